@@ -98,7 +98,7 @@ Public Class Form_DXFImport
 
             With Me.CheckedListBox1
                 .Items.Clear()
-                .Items.AddRange(dxfImporter.layers.ToArray)
+                .Items.AddRange(dxfImporter.layerNames.ToArray)
             End With
 
             ' Walls from a previous file are dropped until layers are checked again.

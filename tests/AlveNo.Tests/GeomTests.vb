@@ -1,3 +1,5 @@
+Imports AlveNo.Geom
+
 ''' <summary>
 ''' Part 002: the geometry of Geom, WMDictionary and Margin.
 ''' </summary>

@@ -155,7 +155,7 @@ Public Class Wall
             ' and kL is singular. Each access reevaluates stiffness, including any user
             ' expression.
             kL = MathNet.Numerics.LinearAlgebra.Matrix(Of Double).Build.Dense(3, 3)
-            kL(0, 0) = Me.stiffness
+            kL.Item(0, 0) = Me.stiffness
             Return kL
         End Get
     End Property
@@ -169,11 +169,11 @@ Public Class Wall
             ' the third one as rigid-body rotation. For midpoint (2,3), row 0 is [1,0,-3] and row
             ' 1 is [0,1,2].
             mTTrans = MathNet.Numerics.LinearAlgebra.Matrix(Of Double).Build.Dense(3, 3)
-            mTTrans(0, 0) = 1
-            mTTrans(0, 2) = -Me.midpoint.y
-            mTTrans(1, 1) = 1
-            mTTrans(1, 2) = Me.midpoint.x
-            mTTrans(2, 2) = 1
+            mTTrans.Item(0, 0) = 1
+            mTTrans.Item(0, 2) = -Me.midpoint.y
+            mTTrans.Item(1, 1) = 1
+            mTTrans.Item(1, 2) = Me.midpoint.x
+            mTTrans.Item(2, 2) = 1
             Return mTTrans
         End Get
     End Property
@@ -217,11 +217,11 @@ Public Class Wall
             ' equals the global y displacement. The third degree of freedom passes through
             ' unchanged.
             mTRot = MathNet.Numerics.LinearAlgebra.Matrix(Of Double).Build.Dense(3, 3)
-            mTRot(0, 0) = Math.Cos(alpha)
-            mTRot(0, 1) = Math.Sin(alpha)
-            mTRot(1, 0) = -Math.Sin(alpha)
-            mTRot(1, 1) = Math.Cos(alpha)
-            mTRot(2, 2) = 1
+            mTRot.Item(0, 0) = Math.Cos(alpha)
+            mTRot.Item(0, 1) = Math.Sin(alpha)
+            mTRot.Item(1, 0) = -Math.Sin(alpha)
+            mTRot.Item(1, 1) = Math.Cos(alpha)
+            mTRot.Item(2, 2) = 1
             Return mTRot
         End Get
     End Property

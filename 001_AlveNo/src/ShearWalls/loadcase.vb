@@ -366,7 +366,7 @@ Public Class loadcase
     ''' GeometricCenter with xmin=0, Lx=10, eccentricity 10 % and factor_ex=1 gives x = 0 + 5 + 1 =
     ''' 6.
     ''' </summary>
-    ReadOnly Property loadPositionEx(Optional ByVal factor_ex As Integer = 0, Optional ByVal factor_ey As Integer = 0,
+    Default ReadOnly Property loadPositionEx(ByVal factor_ex As Integer, Optional ByVal factor_ey As Integer = 0,
                                      Optional ByVal boundingRectangle As Rectangle = Nothing, Optional ByVal cx As Double = 1,
                                      Optional ByVal cy As Double = 1) As WMDraw.Point
         Get
