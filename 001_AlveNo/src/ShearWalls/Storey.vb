@@ -1111,8 +1111,8 @@ Public Class Storey
         Dim highlightDirectionPen As WMDraw.pen
 
         Select Case context
-            Case WMDraw.Contexts.svg
-                drawing.setContext(WMDraw.Contexts.svg, New Object() {height_mm, width_mm, "mm"})
+            Case WMDraw.Contexts.svg, WMDraw.Contexts.Single
+                drawing.setContext(context, New Object() {height_mm, width_mm, "mm"})
                 drawing.ContextObject.Margin.left = marginLeft_mm
                 drawing.ContextObject.Margin.top = marginTop_mm
                 drawing.ContextObject.Margin.right = marginRight_mm
@@ -1316,7 +1316,7 @@ Public Class Storey
 
         drawing.draw()
         Select Case context
-            Case WMDraw.Contexts.svg
+            Case WMDraw.Contexts.svg, WMDraw.Contexts.Single
                 Return drawing.FileName
             Case WMDraw.Contexts.wpf
                 Return canvas

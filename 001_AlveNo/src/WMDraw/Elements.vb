@@ -131,7 +131,7 @@ Public Class Point
     End Function
 
     Friend Overrides Sub render(s As sheet, p As painter)
-        If display = PointDisplay.dot Then p.circle(s.toPaper(Me), s.toMm(displaySize.width) / 2, pen, pen.color, pen.opacity)
+        If display = PointDisplay.dot Then p.circle(s.toPaper(Me), s.toMm(displaySize.width, displaySize.Reference) / 2, pen, pen.color, pen.opacity)
     End Sub
 End Class
 

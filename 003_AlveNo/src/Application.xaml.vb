@@ -1,0 +1,5 @@
+''' <summary>
+''' The viewer's start: Application.xaml opens MainWindow.
+''' </summary>
+Class Application
+End Class
