@@ -47,6 +47,21 @@ Public Class StoreyTests
     End Sub
 
     <Fact>
+    Public Sub RotatedBoxKeepsItsStiffnessesAlongRotatedPrincipalAxes()
+        Dim c = Math.Cos(Math.PI / 6), si = Math.Sin(Math.PI / 6)
+        Dim s As New Storey
+        For Each w In box().walls
+            s.addWall(w.pStart.x * c - w.pStart.y * si, w.pStart.x * si + w.pStart.y * c, w.pEnd.x * c - w.pEnd.y * si, w.pEnd.x * si + w.pEnd.y * c)
+        Next
+        s.calculate()
+        Assert.True(s.isWallSystemOrthogonal)
+        Assert.False(s.isMainAxesXY)
+        Assert.Equal({6.0, 8.0}, {Math.Round(s.CentralStiffness(0), 6), Math.Round(s.CentralStiffness(1), 6)}.OrderBy(Function(k) k).ToArray)
+        Assert.Equal(42.0, s.CentralStiffness(2), 6)
+        Assert.Equal(2 * c - 1.5 * si, s.center.x, 6)
+    End Sub
+
+    <Fact>
     Public Sub ParallelWallsAreKinematic()
         Dim s As New Storey
         s.addWall(0, 0, 4, 0)
@@ -124,6 +139,13 @@ Public Class StoreyTests
         Assert.Equal(1.5, CDbl(data(2, 1)), 6)
         Assert.Equal(4.0, data(3, 1))
         Assert.Equal(3.0, data(4, 1))
+        ' The plan reaches x = -2 only through the end of the first wall.
+        Dim s As New Storey
+        s.addWall(6, 0, -2, 0)
+        s.addWall(0, 0, 0, 3)
+        s.addWall(4, 3, 4, 0)
+        Assert.Equal(8.0, s.boundingRectangle.Lx)
+        Assert.Equal(-2.0, s.boundingRectangle.xmin)
     End Sub
 
     <Fact>

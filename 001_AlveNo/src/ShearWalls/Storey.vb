@@ -385,12 +385,11 @@ Public Class Storey
                     boundingRectangle.x2 = w.pStart.x
                     boundingRectangle.y2 = w.pStart.y
                     firstPoint = False
-                Else
-                    If boundingRectangle.x1 > w.pStart.x Then boundingRectangle.x1 = w.pStart.x
-                    If boundingRectangle.x1 > w.pEnd.x Then boundingRectangle.x1 = w.pEnd.x
-                    If boundingRectangle.y1 > w.pStart.y Then boundingRectangle.y1 = w.pStart.y
-                    If boundingRectangle.y1 > w.pEnd.y Then boundingRectangle.y1 = w.pEnd.y
                 End If
+                If boundingRectangle.x1 > w.pStart.x Then boundingRectangle.x1 = w.pStart.x
+                If boundingRectangle.x1 > w.pEnd.x Then boundingRectangle.x1 = w.pEnd.x
+                If boundingRectangle.y1 > w.pStart.y Then boundingRectangle.y1 = w.pStart.y
+                If boundingRectangle.y1 > w.pEnd.y Then boundingRectangle.y1 = w.pEnd.y
                 If boundingRectangle.x2 < w.pStart.x Then boundingRectangle.x2 = w.pStart.x
                 If boundingRectangle.x2 < w.pEnd.x Then boundingRectangle.x2 = w.pEnd.x
                 If boundingRectangle.y2 < w.pStart.y Then boundingRectangle.y2 = w.pStart.y
@@ -2092,9 +2091,9 @@ Public Class Storey
                 K = K.Add(w.kG)
                 'Check, Whether the wall directions differ 90°
                 If firstWall Then
-                    ' The reference angle is the first wall's unrounded angle; only the compared
-                    ' angles are rounded to 5 decimals.
-                    alphaI = w.alphaDeg
+                    ' The reference angle is rounded to 5 decimals like the compared angles, so
+                    ' that walls at 30° and 120° computed from coordinates still differ by 90°.
+                    alphaI = Math.Round(w.alphaDeg, 5)
                     firstWall = False
                 End If
                 ' A wall counts as orthogonal when its rounded angle differs from the first wall's
