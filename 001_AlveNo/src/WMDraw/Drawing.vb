@@ -84,35 +84,42 @@ Public Class Drawing
             ContextObject.sheetWidth_mm = canvas.Width * MM_PER_PX
             ContextObject.sheetHeight_mm = canvas.Height * MM_PER_PX
         End If
-        Dim s As New sheet(ContextObject, p_elements.SelectMany(Function(e) e.modelPoints))
-        Select Case p_context
-            Case Contexts.svg
-                Dim svg As New svgPainter With {.sheet = s}
-                p_elements.ForEach(Sub(e) e.render(s, svg))
-                FileName = Path.ChangeExtension(Path.GetTempFileName, ".svg")
-                File.WriteAllText(FileName, svg.document(ContextObject.sheetWidth_mm, ContextObject.sheetHeight_mm))
-            Case Contexts.wpf
-                If canvas Is Nothing Then Exit Sub
-                Dim cp As New canvasPainter(canvas) With {.sheet = s}
-                p_elements.ForEach(Sub(e) e.render(s, cp))
-            Case Contexts.Single
-                canvas = New System.Windows.Controls.Canvas With {.Width = ContextObject.sheetWidth_mm / MM_PER_PX,
-                    .Height = ContextObject.sheetHeight_mm / MM_PER_PX, .Background = Media.Brushes.White}
-                Dim cp As New canvasPainter(canvas) With {.sheet = s}
-                p_elements.ForEach(Sub(e) e.render(s, cp))
-                Dim size As New Windows.Size(canvas.Width, canvas.Height)
-                canvas.Measure(size)
-                canvas.Arrange(New Windows.Rect(size))
-                Dim bitmap As New Media.Imaging.RenderTargetBitmap(CInt(Math.Ceiling(canvas.Width)), CInt(Math.Ceiling(canvas.Height)), 96, 96, Media.PixelFormats.Pbgra32)
-                bitmap.Render(canvas)
-                Dim encoder As New Media.Imaging.PngBitmapEncoder
-                encoder.Frames.Add(Media.Imaging.BitmapFrame.Create(bitmap))
-                FileName = Path.ChangeExtension(Path.GetTempFileName, ".png")
-                Using stream = File.Create(FileName)
-                    encoder.Save(stream)
-                End Using
-        End Select
+        Dim s As New sheet(ContextObject, p_elements.SelectMany(Function(e) e.modelPoints).ToList)
+        If p_context = Contexts.svg Then
+            Dim svg As New svgPainter(s)
+            p_elements.ForEach(Sub(e) e.render(svg))
+            FileName = tempFile(".svg")
+            File.WriteAllText(FileName, svg.document(ContextObject.sheetWidth_mm, ContextObject.sheetHeight_mm))
+            Exit Sub
+        End If
+        If p_context = Contexts.Single Then
+            canvas = New System.Windows.Controls.Canvas With {.Width = ContextObject.sheetWidth_mm / MM_PER_PX,
+                .Height = ContextObject.sheetHeight_mm / MM_PER_PX, .Background = Media.Brushes.White}
+        End If
+        If canvas Is Nothing Then Exit Sub
+        Dim cp As New canvasPainter(canvas, s)
+        p_elements.ForEach(Sub(e) e.render(cp))
+        If p_context = Contexts.Single Then
+            Dim size As New Windows.Size(canvas.Width, canvas.Height)
+            canvas.Measure(size)
+            canvas.Arrange(New Windows.Rect(size))
+            Dim bitmap As New Media.Imaging.RenderTargetBitmap(CInt(Math.Ceiling(canvas.Width)), CInt(Math.Ceiling(canvas.Height)), 96, 96, Media.PixelFormats.Pbgra32)
+            bitmap.Render(canvas)
+            Dim encoder As New Media.Imaging.PngBitmapEncoder
+            encoder.Frames.Add(Media.Imaging.BitmapFrame.Create(bitmap))
+            FileName = tempFile(".png")
+            Using stream = File.Create(FileName)
+                encoder.Save(stream)
+            End Using
+        End If
     End Sub
+
+    ''' <summary>
+    ''' A new file name in the temp folder; the file itself is not created.
+    ''' </summary>
+    Private Shared Function tempFile(extension As String) As String
+        Return Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString & extension)
+    End Function
 End Class
 
 ''' <summary>
@@ -126,7 +133,7 @@ Friend Class sheet
     Private ReadOnly scaleX As Double = 1, scaleY As Double = 1
     Private ReadOnly xMin, yMax, shiftX, shiftY As Double
 
-    Public Sub New(c As context, points As IEnumerable(Of Point))
+    Public Sub New(c As context, points As List(Of Point))
         Dim m = c.Margin
         Dim fx = If(m.Reference = Reference.relative, c.sheetWidth_mm, 1.0)
         Dim fy = If(m.Reference = Reference.relative, c.sheetHeight_mm, 1.0)
@@ -193,12 +200,20 @@ Friend MustInherit Class painter
     ''' </summary>
     Public MustOverride Sub text(position As Windows.Point, value As String, angleDeg As Double, color As Media.Color)
     Protected Const TEXT_SIZE As Double = 2.5
-    Public Property sheet As sheet
+    Public ReadOnly Property sheet As sheet
+
+    Protected Sub New(sheet As sheet)
+        Me.sheet = sheet
+    End Sub
 End Class
 
 Friend Class svgPainter
     Inherits painter
     Private ReadOnly p_body As New System.Text.StringBuilder
+
+    Public Sub New(sheet As sheet)
+        MyBase.New(sheet)
+    End Sub
 
     Private Shared Function n(value As Double) As String
         Return value.ToString("0.###", CultureInfo.InvariantCulture)
@@ -250,7 +265,8 @@ Friend Class canvasPainter
     Private Const PX_PER_MM As Double = 96 / 25.4
     Private ReadOnly p_canvas As System.Windows.Controls.Canvas
 
-    Public Sub New(canvas As System.Windows.Controls.Canvas)
+    Public Sub New(canvas As System.Windows.Controls.Canvas, sheet As sheet)
+        MyBase.New(sheet)
         p_canvas = canvas
     End Sub
 

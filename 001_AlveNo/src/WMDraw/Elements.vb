@@ -97,7 +97,7 @@ Public MustInherit Class element
         Return New Point() {}
     End Function
 
-    Friend MustOverride Sub render(s As sheet, p As painter)
+    Friend MustOverride Sub render(p As painter)
 End Class
 
 ''' <summary>
@@ -130,8 +130,8 @@ Public Class Point
         Return If(Reference = Reference.model, {Me}, New Point() {})
     End Function
 
-    Friend Overrides Sub render(s As sheet, p As painter)
-        If display = PointDisplay.dot Then p.circle(s.toPaper(Me), s.toMm(displaySize.width, displaySize.Reference) / 2, pen, pen.color, pen.opacity)
+    Friend Overrides Sub render(p As painter)
+        If display = PointDisplay.dot Then p.circle(p.sheet.toPaper(Me), p.sheet.toMm(displaySize.width, displaySize.Reference) / 2, pen, pen.color, pen.opacity)
     End Sub
 End Class
 
@@ -152,8 +152,8 @@ Public Class Line
         Return startPoint.modelPoints.Concat(endPoint.modelPoints)
     End Function
 
-    Friend Overrides Sub render(s As sheet, p As painter)
-        p.line(s.toPaper(startPoint), s.toPaper(endPoint), pen)
+    Friend Overrides Sub render(p As painter)
+        p.line(p.sheet.toPaper(startPoint), p.sheet.toPaper(endPoint), pen)
     End Sub
 End Class
 
@@ -175,8 +175,8 @@ Public Class Rectangle
         Return startPoint.modelPoints.Concat(endPoint.modelPoints)
     End Function
 
-    Friend Overrides Sub render(s As sheet, p As painter)
-        Dim a = s.toPaper(startPoint), b = s.toPaper(endPoint)
+    Friend Overrides Sub render(p As painter)
+        Dim a = p.sheet.toPaper(startPoint), b = p.sheet.toPaper(endPoint)
         Dim corners = {a, New Windows.Point(b.X, a.Y), b, New Windows.Point(a.X, b.Y)}
         p.polygon(corners, pen, fill.color, fill.Brush.Opacity * fill.color.A / 255)
         If fill.hatch Is Nothing OrElse fill.hatchSpacing <= 0 Then Exit Sub
@@ -217,8 +217,8 @@ Public Class Text
         Return position.modelPoints
     End Function
 
-    Friend Overrides Sub render(s As sheet, p As painter)
-        p.text(s.toPaper(position), text, angle, pen.color)
+    Friend Overrides Sub render(p As painter)
+        p.text(p.sheet.toPaper(position), text, angle, pen.color)
     End Sub
 End Class
 
@@ -275,15 +275,15 @@ Public Class ForceArrow
         Return tipPoint.modelPoints
     End Function
 
-    Friend Overrides Sub render(s As sheet, p As painter)
+    Friend Overrides Sub render(p As painter)
         Dim force = Math.Sqrt(Fx ^ 2 + Fy ^ 2)
         Dim angle = If(force = 0, p_angle, Math.Atan2(Fy, Fx))
         Dim d As New Windows.Vector(Math.Cos(angle), -Math.Sin(angle))
         Dim length = If(maximumForce > 0, MAX_LENGTH * force / maximumForce, MAX_LENGTH)
-        Dim tip = s.toPaper(tipPoint) + d * s.toMm(offset.width, offset.Reference)
+        Dim tip = p.sheet.toPaper(tipPoint) + d * p.sheet.toMm(offset.width, offset.Reference)
         Dim tail = tip - d * length
-        Dim head = s.toMm(arrowSize.height, arrowSize.Reference)
-        Dim half = s.toMm(arrowSize.width, arrowSize.Reference) / 2
+        Dim head = p.sheet.toMm(arrowSize.height, arrowSize.Reference)
+        Dim half = p.sheet.toMm(arrowSize.width, arrowSize.Reference) / 2
         Dim n As New Windows.Vector(-d.Y, d.X)
         Dim baseMid = tip - d * head
         If length > head Then p.line(tail, baseMid, pen)
@@ -311,8 +311,8 @@ Public Class MomentArc
         Return midPoint.modelPoints
     End Function
 
-    Friend Overrides Sub render(s As sheet, p As painter)
-        Dim c = s.toPaper(midPoint)
+    Friend Overrides Sub render(p As painter)
+        Dim c = p.sheet.toPaper(midPoint)
         Dim arc = Enumerable.Range(0, 28).Select(Function(i) c + New Windows.Vector(Math.Cos(i * Math.PI / 18), -Math.Sin(i * Math.PI / 18)) * RADIUS).ToArray
         For i = 1 To arc.Length - 1
             p.line(arc(i - 1), arc(i), pen)
@@ -348,15 +348,15 @@ Public Class BeamUniformLoad
     Public Property captionMidpoint As String = ""
     Public Property fill As New fill
 
-    Friend Overrides Sub render(s As sheet, p As painter)
-        Dim a = s.toPaper(startPoint), b = s.toPaper(endPoint)
+    Friend Overrides Sub render(p As painter)
+        Dim a = p.sheet.toPaper(startPoint), b = p.sheet.toPaper(endPoint)
         Dim along = b - a
         If along.Length = 0 Then Exit Sub
         along.Normalize()
         Dim n As New Windows.Vector(along.Y, -along.X)
-        Dim o = s.toMm(loadOffset.height, loadOffset.Reference)
-        Dim qa = s.toMm(loadIntensityStart.height, loadIntensityStart.Reference)
-        Dim qb = s.toMm(loadIntensityEnd.height, loadIntensityEnd.Reference)
+        Dim o = p.sheet.toMm(loadOffset.height, loadOffset.Reference)
+        Dim qa = p.sheet.toMm(loadIntensityStart.height, loadIntensityStart.Reference)
+        Dim qb = p.sheet.toMm(loadIntensityEnd.height, loadIntensityEnd.Reference)
         Dim band = {a + n * o, b + n * o, b + n * (o + qb), a + n * (o + qa)}
         p.polygon(band, pen, fill.color, fill.Brush.Opacity * fill.color.A / 255)
         If drawArrows Then
