@@ -26,8 +26,6 @@ Public Class Form_Walls
 
     Protected Overrides Sub OnLoad(e As EventArgs)
         MyBase.OnLoad(e)
-        Grid_Walls.Rows.Clear()
-        If storey.walls.Count = 0 Then Exit Sub
         Dim data As Object(,) = storey.inputData_Walls
         For i = 0 To data.GetUpperBound(0)
             Dim row(6) As Object

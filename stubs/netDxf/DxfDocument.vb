@@ -35,9 +35,13 @@ Public Class DxfDocument
     ''' Adds the entity; its layer joins the layer table when no layer of that name is there yet.
     ''' </summary>
     Public Sub AddEntity(entity As EntityObject)
-        If Not Layers.Any(Function(l) l.Name = entity.Layer.Name) Then Layers.Add(entity.Layer)
+        If findLayer(entity.Layer.Name) Is Nothing Then Layers.Add(entity.Layer)
         p_entities.Add(entity)
     End Sub
+
+    Private Function findLayer(name As String) As Layer
+        Return Layers.FirstOrDefault(Function(l) l.Name = name)
+    End Function
 
     Public Sub Save(file As String)
         Using w As New StreamWriter(file)
@@ -81,11 +85,10 @@ Public Class DxfDocument
             End If
             If codes(k) = 0 AndAlso section = "TABLES" AndAlso values(k) = "LAYER" Then
                 Dim name = groupValue(codes, values, k, 2)
-                If name IsNot Nothing AndAlso Not doc.Layers.Any(Function(l) l.Name = name) Then doc.Layers.Add(New Layer(name))
+                If name IsNot Nothing AndAlso doc.findLayer(name) Is Nothing Then doc.Layers.Add(New Layer(name))
             ElseIf codes(k) = 0 AndAlso section = "ENTITIES" AndAlso (values(k) = "LINE" OrElse values(k) = "LWPOLYLINE") Then
                 Dim layerName = If(groupValue(codes, values, k, 8), "0")
-                Dim layer = doc.Layers.FirstOrDefault(Function(l) l.Name = layerName)
-                If layer Is Nothing Then layer = New Layer(layerName)
+                Dim layer = If(doc.findLayer(layerName), New Layer(layerName))
                 Dim entity As EntityObject
                 If values(k) = "LINE" Then
                     entity = New Line(New Vector2(number(codes, values, k, 10), number(codes, values, k, 20)),
