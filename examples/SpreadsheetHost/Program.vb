@@ -12,6 +12,9 @@ Module Program
             Console.WriteLine("usage: SpreadsheetHost walls.csv loadcases.csv heights.csv [dxf FILE | import | loadcases | connector]")
             Return 1
         End If
+        ' A host handles the exceptions of its UI: the message is printed and the dialog stays open
+        ' (here, for instance, the WPF preview that Mono cannot draw).
+        AddHandler System.Windows.Forms.Application.ThreadException, Sub(sender, e) Console.WriteLine("error: " & e.Exception.Message)
         ' As the spreadsheet does it: late bound, by name.
         Dim app As Object = CreateObject("AlveNo.ShearWalls.application")
         Dim storey As Object = app.storey

@@ -130,11 +130,11 @@ Namespace Entities
         End Sub
 
         Friend Overrides Sub Write(pair As Action(Of Integer, Object))
-            pair(0, "HATCH") : pair(8, Layer.Name)
+            pair(0, "HATCH") : pair(100, "AcDbEntity") : pair(8, Layer.Name)
             If Color IsNot Nothing Then pair(62, Color.Index)
             ' Group 440: transparency type 2 (value) in the high byte, alpha 0..255 in the low one.
             If Transparency IsNot Nothing Then pair(440, &H2000000 Or CInt(255 * (100 - Transparency.Value) / 100))
-            pair(10, 0) : pair(20, 0) : pair(30, 0)
+            pair(100, "AcDbHatch") : pair(10, 0) : pair(20, 0) : pair(30, 0)
             pair(210, 0) : pair(220, 0) : pair(230, 1)
             pair(2, "SOLID") : pair(70, 1) : pair(71, If(Associative, 1, 0))
             pair(91, BoundaryPaths.Count)
