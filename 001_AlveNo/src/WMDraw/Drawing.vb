@@ -15,8 +15,8 @@ Public Enum Contexts
 End Enum
 
 ''' <summary>
-''' Margins of the drawing area on the sheet, in millimetres (paper) or fractions of the sheet
-''' (relative).
+''' Margins of the drawing area on the sheet, in pixels of 1/96 inch (paper) or fractions of the
+''' sheet (relative).
 ''' </summary>
 Public Class contextMargin
     Inherits Global.AlveNo.Margin
@@ -41,7 +41,7 @@ End Class
 ''' Collects elements in model units and renders them fitted into the sheet less its margins.
 ''' </summary>
 Public Class Drawing
-    Private Const MM_PER_PX As Double = 25.4 / 96
+    Friend Const MM_PER_PX As Double = 25.4 / 96
     Private ReadOnly p_elements As New List(Of element)
     Private p_context As Contexts = Contexts.wpf
 
@@ -123,10 +123,10 @@ Public Class Drawing
 End Class
 
 ''' <summary>
-''' Turns model, paper and relative coordinates into millimetres on the sheet (origin top left,
-''' y down). The model's extent is fitted into the sheet less its margins: fitWidth and fitHeight
-''' scale each axis to fill it, fitProportional takes the smaller scale for both, and the extent is
-''' centred.
+''' Turns model, paper (pixels of 1/96 inch) and relative coordinates into millimetres on the
+''' sheet (origin top left, y down). The model's extent is fitted into the sheet less its margins:
+''' fitWidth and fitHeight scale each axis to fill it, fitProportional takes the smaller scale for
+''' both, and the extent is centred.
 ''' </summary>
 Friend Class sheet
     Private ReadOnly left, top, areaWidth, areaHeight As Double
@@ -135,8 +135,8 @@ Friend Class sheet
 
     Public Sub New(c As context, points As List(Of Point))
         Dim m = c.Margin
-        Dim fx = If(m.Reference = Reference.relative, c.sheetWidth_mm, 1.0)
-        Dim fy = If(m.Reference = Reference.relative, c.sheetHeight_mm, 1.0)
+        Dim fx = If(m.Reference = Reference.relative, c.sheetWidth_mm, Drawing.MM_PER_PX)
+        Dim fy = If(m.Reference = Reference.relative, c.sheetHeight_mm, Drawing.MM_PER_PX)
         left = m.left * fx
         top = m.top * fy
         areaWidth = c.sheetWidth_mm - (m.left + m.right) * fx
@@ -161,7 +161,7 @@ Friend Class sheet
     Public Function toPaper(p As Point) As Windows.Point
         Select Case p.Reference
             Case Reference.paper
-                Return New Windows.Point(p.x, p.y)
+                Return New Windows.Point(p.x * Drawing.MM_PER_PX, p.y * Drawing.MM_PER_PX)
             Case Reference.relative
                 Return New Windows.Point(left + p.x * areaWidth, top + (1 - p.y) * areaHeight)
             Case Else
@@ -170,7 +170,7 @@ Friend Class sheet
     End Function
 
     ''' <summary>
-    ''' A length in millimetres on the sheet.
+    ''' A length in millimetres on the sheet; paper lengths are given in pixels of 1/96 inch.
     ''' </summary>
     Public Function toMm(value As Double, Optional reference As Reference = Reference.paper) As Double
         Select Case reference
@@ -179,7 +179,7 @@ Friend Class sheet
             Case Reference.relative
                 Return value * Math.Min(areaWidth, areaHeight)
             Case Else
-                Return value
+                Return value * Drawing.MM_PER_PX
         End Select
     End Function
 
@@ -270,8 +270,11 @@ Friend Class canvasPainter
         p_canvas = canvas
     End Sub
 
+    ''' <summary>
+    ''' The colour's own alpha is left out: opacity is the whole of it, as in the SVG output.
+    ''' </summary>
     Private Shared Function brush(c As Media.Color, opacity As Double) As Media.Brush
-        Return New Media.SolidColorBrush(c) With {.Opacity = opacity}
+        Return New Media.SolidColorBrush(Media.Color.FromRgb(c.R, c.G, c.B)) With {.Opacity = opacity}
     End Function
 
     Private Shared Function px(p As Windows.Point) As Windows.Point
@@ -279,7 +282,7 @@ Friend Class canvasPainter
     End Function
 
     Private Sub stroke(shape As Shapes.Shape, p As pen)
-        shape.Stroke = brush(p.color, p.opacity)
+        shape.Stroke = brush(p.color, p.opacity * p.color.A / 255)
         shape.StrokeThickness = sheet.thickness(p) * PX_PER_MM
         If p.dashString <> "" Then
             shape.StrokeDashArray = New Media.DoubleCollection(p.dashString.Split(","c).Select(Function(d) Double.Parse(d, CultureInfo.InvariantCulture)))

@@ -2,8 +2,8 @@ Imports Media = System.Windows.Media
 
 Namespace WMDraw
 ''' <summary>
-''' What a coordinate or size is measured in: model units (y up), millimetres on the sheet, or
-''' fractions of the drawing area (y up).
+''' What a coordinate or size is measured in: model units (y up), pixels of 1/96 inch on the
+''' paper, or fractions of the drawing area (y up).
 ''' </summary>
 Public Enum Reference
     model
@@ -17,7 +17,7 @@ Public Enum PointDisplay
 End Enum
 
 ''' <summary>
-''' A width and height, by default in millimetres on the sheet.
+''' A width and height, by default in pixels of 1/96 inch on the paper.
 ''' </summary>
 Public Class size
     Public Property width As Double
@@ -35,14 +35,14 @@ Public Class size
 End Class
 
 ''' <summary>
-''' Stroke of an element. Colours are WPF colours; thickness is in millimetres on the sheet unless
-''' thicknessReference says model units. dashString holds dash and gap lengths in multiples of the
-''' thickness, e.g. "10,4,2,4".
+''' Stroke of an element. Colours are WPF colours; thickness is in pixels of 1/96 inch on the paper
+''' unless thicknessReference says model units. dashString holds dash and gap lengths in multiples
+''' of the thickness, e.g. "10,4,2,4".
 ''' </summary>
 Public Class pen
     Public Property color As Media.Color = Media.Colors.Black
     Public Property opacity As Double = 1
-    Public Property thickness As Double = 0.25
+    Public Property thickness As Double = 1
     Public Property thicknessReference As Reference = Reference.paper
     Public Property dashString As String = ""
 End Class
@@ -74,8 +74,8 @@ Public Class fill
     Friend Property hatchAngle As Double
 
     ''' <summary>
-    ''' Fills with lines of the colour and opacity, thickness and spacing in millimetres on the
-    ''' sheet, at angleDeg counterclockwise from the x axis, instead of a solid colour.
+    ''' Fills with lines of the colour and opacity, thickness and spacing in pixels of 1/96 inch on
+    ''' the paper, at angleDeg counterclockwise from the x axis, instead of a solid colour.
     ''' </summary>
     Public Sub setLinearHatch(color As Media.Color, opacity As Double, thickness As Double, spacing As Double, angleDeg As Double)
         hatch = New pen With {.color = color, .opacity = opacity, .thickness = thickness}
@@ -185,7 +185,8 @@ Public Class Rectangle
         Dim n As New Windows.Vector(-d.Y, d.X)
         Dim x0 = Math.Min(a.X, b.X), x1 = Math.Max(a.X, b.X), y0 = Math.Min(a.Y, b.Y), y1 = Math.Max(a.Y, b.Y)
         Dim offsets = corners.Select(Function(c) c.X * n.X + c.Y * n.Y)
-        Dim o = Math.Ceiling(offsets.Min / fill.hatchSpacing) * fill.hatchSpacing
+        Dim spacing = p.sheet.toMm(fill.hatchSpacing)
+        Dim o = Math.Ceiling(offsets.Min / spacing) * spacing
         While o <= offsets.Max
             Dim origin = New Windows.Point(n.X * o, n.Y * o)
             Dim tMin = Double.NegativeInfinity, tMax = Double.PositiveInfinity
@@ -199,7 +200,7 @@ Public Class Rectangle
                 End If
             Next
             If tMax > tMin Then p.line(origin + d * tMin, origin + d * tMax, fill.hatch)
-            o += fill.hatchSpacing
+            o += spacing
         End While
     End Sub
 End Class
@@ -250,7 +251,7 @@ Public Class ForceArrow
     Public Property caption As String = ""
     Public Property endPointDisplay As PointDisplay = PointDisplay.none
     Public Property ArrowTipType As arrowTipTypes = arrowTipTypes.filled
-    Public Property arrowSize As New size With {.height = 3, .width = 2}
+    Public Property arrowSize As New size With {.height = 11, .width = 8}
     ''' <summary>
     ''' Moves the arrow along its own direction; a negative offset stops it short of tipPoint.
     ''' </summary>
@@ -317,7 +318,8 @@ Public Class MomentArc
         For i = 1 To arc.Length - 1
             p.line(arc(i - 1), arc(i), pen)
         Next
-        Dim tip = arc.Last, t As New Windows.Vector(Math.Sin(27 * Math.PI / 18), Math.Cos(27 * Math.PI / 18))
+        ' The arc's direction at its end, the derivative of (cos φ, −sin φ): the head points along it.
+        Dim tip = arc.Last, t As New Windows.Vector(-Math.Sin(27 * Math.PI / 18), -Math.Cos(27 * Math.PI / 18))
         Dim n As New Windows.Vector(-t.Y, t.X)
         p.polygon({tip + t * 1.5, tip - t * 1.5 + n * 1, tip - t * 1.5 - n * 1}, pen, pen.color, pen.opacity)
         p.text(c + New Windows.Vector(0, -RADIUS - 3), caption, 0, pen.color)
