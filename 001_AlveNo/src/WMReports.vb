@@ -725,6 +725,7 @@ Public Class WMReport
             myproc = System.Diagnostics.Process.Start(myprocinf)
         Catch ex As Exception
         End Try
+        myproc.WaitForExit()
         exitcode = myproc.ExitCode
         ' The PDF path is recorded only on exit code 0. "calc.wmReport" gives "calc.pdf" in the
         ' same directory.

@@ -311,6 +311,13 @@ Public Class DocumentPaginatorWrapper
         End Get
     End Property
 
+    ''' <summary>
+    ''' Counts the pages on the wrapped paginator; the base class would ask for page Int32.MaxValue.
+    ''' </summary>
+    Public Overrides Sub ComputePageCount()
+        m_Paginator.ComputePageCount()
+    End Sub
+
     Public Overrides ReadOnly Property PageCount As Integer
         Get
             Return m_Paginator.PageCount
