@@ -87,9 +87,9 @@ Public Class Form_DXFImport
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         'Einlesen 
         Try
+            ' Without a selected recent file there is nothing to read.
+            If CBX_FileName.SelectedItem Is Nothing Then Exit Sub
             With dxfImporter
-                ' A recent file must be selected first; only FileNotFoundException is handled
-                ' below.
                 .filename = CBX_FileName.SelectedItem.FilePath
                 .readLayersFromFile()
                 ' OK and Cancel both continue, because the result is not read.

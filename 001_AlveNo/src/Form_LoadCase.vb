@@ -93,7 +93,7 @@ Public Class Form_LoadCase
 
     Private Sub ComboBox_LoadGroup_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles ComboBox_LoadGroup.SelectedIndexChanged
         ' Commits the group choice at once instead of waiting for the control to lose focus.
-        bs_loadCaseGroup.EndEdit()
+        bs2.EndEdit()
     End Sub
 
     Private Sub bs2_ListChanged(sender As Object, e As System.ComponentModel.ListChangedEventArgs) Handles bs2.ListChanged
@@ -214,7 +214,8 @@ Public Class Form_LoadCase
     End Function
     Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) Handles Button1.Click
         Dim mydialog As New Form_LoadCaseNew
-        mydialog.loadCaseKeys = storey.loadcases.Keys.ToArray
+        ' The names in the list, including cases added since the dialog opened.
+        mydialog.loadCaseKeys = bs1.List.Cast(Of KeyValuePair(Of String, ShearWalls.loadcase)).Select(Function(pair) pair.Key).ToArray
         mydialog.loadCaseName = findSuccessorString(mydialog.loadCaseKeys)
         Dim dlgres = mydialog.ShowDialog()
         Select Case dlgres
@@ -223,7 +224,7 @@ Public Class Form_LoadCase
                 Dim newKeysValuePair As New KeyValuePair(Of String, ShearWalls.loadcase)
                 newKeysValuePair = New KeyValuePair(Of String, ShearWalls.loadcase)(mydialog.loadCaseName, newLoadcase)
 
-                If bs1.Contains(newKeysValuePair) = False Then
+                If mydialog.loadCaseKeys.Contains(mydialog.loadCaseName) = False Then
                     Try
                         If bs1.Count > 0 Then
                             bs1.MoveLast()

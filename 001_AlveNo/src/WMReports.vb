@@ -59,7 +59,7 @@ Public Class WMReport
             p_filename = p_filename & p_fileExtension
         Else
             If LCase(oldExtension) <> LCase(p_fileExtension) Then
-                p_filename = p_filename.Replace(oldExtension, p_fileExtension)
+                p_filename = System.IO.Path.ChangeExtension(p_filename, p_fileExtension)
             End If
         End If
     End Sub
@@ -371,12 +371,12 @@ Public Class WMReport
 
         'do set the text of each cell
         For row = LBound(tableArray, 1) To UBound(tableArray, 1)
-            ' Each row is placed in its own TableRowGroup, and a TableColumn is added per pass of
-            ' the row loop.
-            thisTable.Columns.Add(New System.Windows.Documents.TableColumn)
+            ' Each row is placed in its own TableRowGroup. The first row adds one TableColumn per
+            ' column.
             tableRow = New System.Windows.Documents.TableRow
 
             For column = LBound(tableArray, 2) To UBound(tableArray, 2)
+                If row = LBound(tableArray, 1) Then thisTable.Columns.Add(New System.Windows.Documents.TableColumn)
                 ' Strings are left-aligned. Single, Double and integer types are right-aligned and
                 ' formatted with "G" in the current culture, so 1.5 shows as "1,5" under a German
                 ' culture.
@@ -390,6 +390,9 @@ Public Class WMReport
                     Case "Long", "Integer", "Byte"
                         tableCell = New Windows.Documents.TableCell(New Windows.Documents.Paragraph(New Windows.Documents.Run(String.Format("{0:G}", tableArray(row, column)))))
                         tableCell.TextAlignment = Windows.TextAlignment.Right
+                    ' Any other value, an empty cell included, gets a left-aligned cell of its own.
+                    Case Else
+                        tableCell = New Windows.Documents.TableCell(New Windows.Documents.Paragraph(New Windows.Documents.Run(String.Format("{0}", tableArray(row, column)))))
                 End Select
                 tableRow.Cells.Add(tableCell)
             Next
@@ -405,6 +408,7 @@ Public Class WMReport
 
         'add table to the wpfDocument
         Me.wpfDoc.Blocks.Add(thisTable)
+        Me.saved = False
     End Sub
 
     'from stack overflow:
@@ -589,6 +593,10 @@ Public Class WMReport
                     p.Inlines.Add(firstRun)
                     p.Inlines.Add(secondRun)
                     T1pos = thisTagpos + Len(s2)
+                Else
+                    ' An opening tag without its closing tag ends the search; the rest of the text,
+                    ' tag included, becomes the plain last run.
+                    nextTagPos = 0
                 End If
             End If
         Loop While T1pos < Text.Length And nextTagPos > 0
@@ -617,7 +625,9 @@ Public Class WMReport
     Sub Save()
 
         'Convert Windows.documents.flowdocument to xml:
-        If Me.Name <> "" Then Me.wpfDoc.Name = Me.Name
+        ' The element name must be an identifier, so other characters, and a leading digit, become
+        ' "_" (a source file name "storey 1.xlsx" gives "storey_1_xlsx").
+        If Me.Name <> "" Then Me.wpfDoc.Name = System.Text.RegularExpressions.Regex.Replace(Me.Name, "^(?=\d)|\W", "_")
 
         ' Millimetres are converted to WPF units of 1/96 inch: mm / 10 / 2.54 * 96. A4 width 210
         ' mm gives about 793.7 units, and height 297 mm about 1122.5.
@@ -721,12 +731,15 @@ Public Class WMReport
         Dim myproc As New System.Diagnostics.Process
 
         Dim exitcode As Integer
+        ' A verb that is not registered, or a start that fails or hands over to a running process
+        ' (Nothing), records no PDF.
         Try
             myproc = System.Diagnostics.Process.Start(myprocinf)
+            myproc.WaitForExit()
+            exitcode = myproc.ExitCode
         Catch ex As Exception
+            Exit Sub
         End Try
-        myproc.WaitForExit()
-        exitcode = myproc.ExitCode
         ' The PDF path is recorded only on exit code 0. "calc.wmReport" gives "calc.pdf" in the
         ' same directory.
         If exitcode = 0 Then
@@ -801,8 +814,8 @@ End Class
             End Using
         End Get
         Set(value As String)
-            ' Reading adds to the existing entries without clearing them. Any exception, including
-            ' a duplicate key, is dropped, leaving the entries read before it in place.
+            ' Reading adds to the existing entries without clearing them. An exception, such as
+            ' malformed XML or a duplicate key, reaches the caller; the entries read before it stay.
             Try
                 Using strrdr As New System.IO.StringReader(value)
                     Using xmlrdr As System.Xml.XmlReader = System.Xml.XmlReader.Create(strrdr)
@@ -810,7 +823,7 @@ End Class
                     End Using
                 End Using
             Catch ex As Exception
-
+                Throw
             End Try
         End Set
     End Property

@@ -107,11 +107,11 @@ Public Class headerFooter
     ''' with page 3 becomes "Page 03 {d}".
     ''' </summary>
     Private Function replacePlaceholder(text As String, placeholderKey As String, replacementValue As Object)
-        Dim pattern As String = "(\{)(" & placeholderKey.ToLower & ")(.*)(\})"
+        Dim pattern As String = "(\{)(" & placeholderKey.ToLower & ")(.*?)(\})"
         Dim repl As String = "${1}0$3$4"
-        Dim pattern2 As String = "(\{)([^" & placeholderKey.ToLower & "])(.*)(\})"
+        Dim pattern2 As String = "(\{)([^" & placeholderKey.ToLower & "])(.*?)(\})"
         Dim repl2 As String = "§$2$3~"
-        Dim pattern3 As String = "(\§)([^" & placeholderKey.ToLower & "])(.*)(~)"
+        Dim pattern3 As String = "(\§)([^" & placeholderKey.ToLower & "])(.*?)(~)"
         Dim repl3 As String = "{$2$3}"
         ' Without a placeholder for this key, the text is returned untouched, including any other
         ' braces.

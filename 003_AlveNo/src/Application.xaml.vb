@@ -8,7 +8,8 @@ Class Application
         If e.Args.Length = 2 AndAlso e.Args(0).ToLowerInvariant = "/topdf" Then
             Dim report As FlowDocument
             Using stream As New IO.FileStream(e.Args(1), IO.FileMode.Open, IO.FileAccess.Read)
-                report = CType(Markup.XamlReader.Load(stream), FlowDocument)
+                ' ReportXamlReader, as in MainWindow: a report may come from someone else.
+                report = CType(ReportXamlReader.Load(stream), FlowDocument)
             End Using
             Shutdown(XPSFileProcessor.SaveasPdf(report, IO.Path.ChangeExtension(e.Args(1), ".pdf")))
             Return

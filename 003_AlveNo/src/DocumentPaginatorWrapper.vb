@@ -34,9 +34,9 @@ Public Class DocumentPaginatorWrapper
         'Resources auslesen
         Try
             For Each key In flwDocument.Resources.Keys
-                ' If CStr cannot convert a key, or two keys give the same string, Add throws. The
-                ' copy stops at that key, and entries already added stay.
-                p_resCollection.Add(CStr(key), flwDocument.Resources(key))
+                ' Every key is taken by its text, so a style keyed by its type is copied too; of two
+                ' keys with the same text, the later one stays.
+                p_resCollection(key.ToString) = flwDocument.Resources(key)
             Next
         Catch ex As Exception
         End Try
@@ -166,7 +166,7 @@ Public Class DocumentPaginatorWrapper
             ' The module text is always followed by a line break, so the note is at least two
             ' lines tall.
             txt &= Environment.NewLine
-            If p_resCollection.ContainsKey(creatorVersion) AndAlso p_resCollection(creatorModule) <> "" Then
+            If p_resCollection.ContainsKey(creatorVersion) AndAlso p_resCollection(creatorVersion) <> "" Then
                 txt &= String.Format("V {0}", p_resCollection(creatorVersion))
             End If
 

@@ -41,6 +41,7 @@ Partial Public Class MainWindow
         flow.Blocks.Add(para)
 
         For numOfParagraphs = 1 To CLng(Rnd() * 10)
+            lineOfText = ""
             For numOfLines = 1 To 50
                 lineOfText &= Chr(CInt(97 + Rnd() * 25))
             Next
@@ -64,7 +65,7 @@ Partial Public Class MainWindow
         ' Create the columns and add them to the table's Columns collection.
         Dim numberOfColumns As Integer = 6
         Dim x
-        For x = 0 To numberOfColumns
+        For x = 0 To numberOfColumns - 1
             table.Columns.Add(New TableColumn())
             ' Set alternating background colors for the columns.
             If x Mod 2 = 0 Then
@@ -228,30 +229,41 @@ Partial Public Class MainWindow
         ' Save fileName as lastFile
         My.Settings.LastFile = fileName
 
-        ' Create file stream for reading the fileName
-        Dim xamlFileStream As New System.IO.FileStream(fileName, System.IO.FileMode.Open, System.IO.FileAccess.Read)
-        ' Load reader with XAML file in fileStream
-        Dim flowDoc As FlowDocument = TryCast(XamlReader.Load(CType(xamlFileStream, System.IO.Stream)), FlowDocument)
-        ' Set loaded flow doc as reader document
-        flowDocViewer.Document = flowDoc
+        ' Create file stream for reading the fileName; End Using closes it, also when loading throws
+        Using xamlFileStream As New System.IO.FileStream(fileName, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+            ' Load reader with XAML file in fileStream; ReportXamlReader refuses the types that run
+            ' code while loading, as a report may come from someone else
+            Dim flowDoc As FlowDocument
+            Try
+                flowDoc = TryCast(ReportXamlReader.Load(xamlFileStream), FlowDocument)
+                If flowDoc Is Nothing Then Throw New System.IO.InvalidDataException("Die Datei enthält kein Flow-Dokument.")
+            Catch ex As Exception
+                ' A file that is no readable report leaves the viewer as it is
+                MsgBox(ex.Message, MsgBoxStyle.Critical, "Bericht nicht geöffnet")
+                Exit Sub
+            End Try
+            ' Set loaded flow doc as reader document
+            flowDocViewer.Document = flowDoc
 
-        ' Set the title of the window
-        Dim docTitle As String = ""
-        Try
-            docTitle = flowDoc.Name
-        Catch ex As Exception
-            docTitle = ""
-        End Try
-        If docTitle <> "" Then
-            Me.Title = String.Format("{0} ({1}) - {2}", docTitle, fileName, My.Application.Info.Title)
-        Else
-            Me.Title = String.Format("{0} ({1}) - {2}", System.IO.Path.GetFileName(fileName), System.IO.Path.GetDirectoryName(fileName), My.Application.Info.Title)
-        End If
-        ' Close file stream
-        xamlFileStream.Close()
+            ' Set the title of the window
+            Dim docTitle As String = ""
+            Try
+                docTitle = flowDoc.Name
+            Catch ex As Exception
+                docTitle = ""
+            End Try
+            If docTitle <> "" Then
+                Me.Title = String.Format("{0} ({1}) - {2}", docTitle, fileName, My.Application.Info.Title)
+            Else
+                Me.Title = String.Format("{0} ({1}) - {2}", System.IO.Path.GetFileName(fileName), System.IO.Path.GetDirectoryName(fileName), My.Application.Info.Title)
+            End If
+        End Using
     End Sub
 
     Private Sub SaveFlowDocumentReaderWithXAMLFile(fileName As String)
+
+        ' A cleared viewer has no document to save, and no file is created
+        If flowDocViewer.Document Is Nothing Then Exit Sub
 
         ' Save fileName as lastFile
         My.Settings.LastFile = fileName
@@ -259,12 +271,11 @@ Partial Public Class MainWindow
         ' Set new window title
         Me.Title = fileName
 
-        ' Create file stream for writing the fileName
-        Dim xamlFileStream As New System.IO.FileStream(fileName, System.IO.FileMode.Create, System.IO.FileAccess.ReadWrite)
-        ' Save file with reader document
-        XamlWriter.Save(flowDocViewer.Document, xamlFileStream)
-        ' Close file stream
-        xamlFileStream.Close()
+        ' Create file stream for writing the fileName; End Using closes it, also when saving throws
+        Using xamlFileStream As New System.IO.FileStream(fileName, System.IO.FileMode.Create, System.IO.FileAccess.ReadWrite)
+            ' Save file with reader document
+            XamlWriter.Save(flowDocViewer.Document, xamlFileStream)
+        End Using
     End Sub
 
     Private Sub Generate_Click(sender As Object, e As RoutedEventArgs)
@@ -390,6 +401,8 @@ Partial Public Class MainWindow
         Dim docFileName As String
         Dim docPath As String
 
+        ' A cleared viewer has nothing to write
+        If flowDocViewer.Document Is Nothing Then Exit Sub
         Dim myDialog As New SaveFileDialog
         myDialog.Title = "XPS-Dokument erstellen"
         ' lastFile füllen
@@ -423,6 +436,8 @@ Partial Public Class MainWindow
         Dim flwDoc As FlowDocument
         Dim prtDialog As New PrintDialog()
 
+        ' A cleared viewer has nothing to print
+        If flowDocViewer.Document Is Nothing Then Exit Sub
         If Not prtDialog.ShowDialog() = False Then
             flwDoc = flowDocViewer.Document
             flowDocViewer.Document = Nothing

@@ -59,6 +59,8 @@ Public Class GeomTests
         Dim l1 As New Line(New Point(0, 0), New Point(2, 0))
         Assert.Throws(Of InvalidOperationException)(Function() l1.Intersect(New Line(New Point(0, 1), New Point(2, 1))))
         Assert.Throws(Of InvalidOperationException)(Function() l1.Intersect(New Line(New Point(0, 1), New Point(2, 1)), allowIdenticalLines:=True))
+        ' A parallel line through the origin is not the line y = 1.
+        Assert.Throws(Of InvalidOperationException)(Function() New Line(New Point(0, 1), New Point(2, 1)).Intersect(l1, allowIdenticalLines:=True))
         Dim parallel As Boolean
         Dim endParam As Double? = Nothing
         Dim p = l1.Intersect(New Line(New Point(1, 0), New Point(1.5, 0)), allowIdenticalLines:=True,
@@ -99,6 +101,17 @@ Public Class GeomTests
         Assert.True(r.DoesSegmentIntersect(New Point(5, 3), New Point(7, 7)))
         Assert.False(r.DoesSegmentIntersect(New Point(2, 0), New Point(3, 1)))
         Assert.False(r.DoesSegmentIntersect(New Point(6, 0), New Point(7, 5)))
+        ' A first corner set on an empty rectangle is not shared by the second.
+        Dim grown As New Rectangle With {.P1 = New Point(1, 1)}
+        grown.includePoint(New Point(5, 3))
+        Assert.Equal(New Point(1, 1), grown.pMin)
+        Assert.Equal(New Point(5, 3), grown.pMax)
+    End Sub
+
+    <Fact>
+    Public Sub HashCodesDoNotOverflow()
+        Dim l As New Line(New Point(0, 0), New Point(-2, -1))
+        Assert.Equal(l.GetHashCode, New Line(New Point(0, 0), New Point(-2, -1)).GetHashCode)
     End Sub
 
     <Fact>
@@ -128,6 +141,7 @@ Public Class GeomTests
         Assert.Equal(0.6, u.x, 9)
         Assert.True(New Vector3D(1, 0, 0).IsCodirectionalTo(New Vector3D(2, 0, 0)))
         Assert.False(New Vector3D(1, 0, 0).IsCodirectionalTo(New Vector3D(-1, 0, 0)))
+        Assert.True(New Vector3D(1, 1, 1).IsCodirectionalTo(New Vector3D(3, 3, 3)))
         Dim p = New Vector3D(New Point3d(1, 1, 1), New Point3d(4, 5, 1)).toPoint
         Assert.Equal(4.0, p.y)
     End Sub

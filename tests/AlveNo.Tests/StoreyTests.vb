@@ -38,6 +38,34 @@ Public Class StoreyTests
     End Sub
 
     <Fact>
+    Public Sub BoxAroundTheOriginHasItsAxesAlongXAndY()
+        ' No coupling terms at all: the principal axes follow x and y.
+        Dim s As New Storey
+        For Each w In box().walls
+            s.addWall(w.pStart.x - 2, w.pStart.y - 1.5, w.pEnd.x - 2, w.pEnd.y - 1.5)
+        Next
+        s.calculate()
+        Assert.True(s.isMainAxesXY)
+        Assert.Equal(8.0, s.CentralStiffness(0), 6)
+        Assert.Equal(6.0, s.CentralStiffness(1), 6)
+    End Sub
+
+    <Fact>
+    Public Sub SectionModuliUseAllWallsWhateverTheirOrder()
+        Dim s As New Storey, reversed As New Storey
+        For Each w In box().walls
+            s.addWall(w.pStart.x + 1, w.pStart.y + 1, w.pEnd.x + 1, w.pEnd.y + 1)
+        Next
+        For Each w In Enumerable.Reverse(s.walls)
+            reversed.addWall(w.pStart.x, w.pStart.y, w.pEnd.x, w.pEnd.y)
+        Next
+        s.calculate()
+        reversed.calculate()
+        Assert.Equal(reversed.walls(3).Wx, s.walls(0).Wx, 9)
+        Assert.Equal(reversed.walls(0).Wy, s.walls(3).Wy, 9)
+    End Sub
+
+    <Fact>
     Public Sub SkewWallsAreNotOrthogonal()
         Dim s = box()
         s.addWall(1, 1, 2, 2)
@@ -82,6 +110,10 @@ Public Class StoreyTests
         Assert.Equal("W1", data(0, 2))
         Assert.Equal(3 * 3 * 2 / 42, CDbl(data(2, 1)), 6)
         Assert.Equal(CDbl(data(2, 1)) / 3, CDbl(data(2, 4)), 6)
+        ' The local displacements of a wall off the origin are those the load case stored.
+        Dim lc = s.loadcases("W1")
+        Dim wall = s.walls(3)
+        Assert.Equal(lc.wallResults(wall.GUID).ul.ToArray, wall.ul(lc.UG).ToArray)
     End Sub
 
     <Fact>
@@ -117,6 +149,10 @@ Public Class StoreyTests
         s.calculateLoadCases()
         Dim data As Object(,) = s.resultData_Wall_LoadCases(True, loadcase.LoadCaseGroups.Wind)
         Assert.True(CDbl(data(0, 1)) > 3 * 6.175 / 2)
+        ' A new storey height is taken up by the automatic influence height.
+        s.h = 4.85
+        Dim higher As Object(,) = s.resultData_Wall_LoadCases(True, loadcase.LoadCaseGroups.Wind)
+        Assert.Equal(CDbl(data(0, 1)) * 7.175 / 6.175, CDbl(higher(0, 1)), 6)
     End Sub
 
     <Fact>
@@ -164,6 +200,16 @@ Public Class StoreyTests
                      Enumerable.Range(0, 12).Select(Function(j) CStr(lcs(0, j))).ToArray)
         Assert.Equal(loadcase.LoadCaseGroups.Earthquake, s.loadcases("LF1").loadCaseGroup)
 
+        ' New tables after a calculation give the results of the new walls and load cases.
+        Dim again = box()
+        again.inputData_LoadCases = New Object(,) {{"W1", "Wind", "Punktlast", 10, 0, 0, 0, "Eigendefiniert", 2, 1.5, 0, 0}}
+        Assert.Equal(5.0, CDbl(again.resultData_Wall_LoadCases()(0, 1)), 6)
+        again.inputData_LoadCases = New Object(,) {{"W1", "Wind", "Punktlast", 20, 0, 0, 0, "Eigendefiniert", 2, 1.5, 0, 0}}
+        Assert.Equal(10.0, CDbl(again.resultData_Wall_LoadCases()(0, 1)), 6)
+        again.inputData_Walls = New Object(,) {{1, "A", 0, 0, 4, 0, 0}, {2, "B", 0, 6, 4, 6, 0}, {3, "C", 0, 0, 0, 6, 0}, {4, "D", 4, 0, 4, 6, 0}}
+        Assert.Equal(6.0, CDbl(again.resultData_General()(4, 1)))
+        Assert.Equal(3.0, CDbl(again.resultData_General()(2, 1)), 6)
+
         s.inputData_Elevation = New Object(,) {{"h", 3.1, "m"}, {"h D", 0.3, "m"}, {"h a", 2, "m"}}
         Dim elevation As Object(,) = s.inputData_Elevation
         Assert.Equal(3.1, elevation(0, 1))
@@ -204,5 +250,21 @@ Public Class StoreyTests
         Assert.Equal(loadcase.loadingPostionTypes.StiffnessCenter, lc.loadingPositionType)
         Assert.Equal("Mitte der Grundrissabmessungen", lc.loadingPostionTypeDescriptionArray(1))
         Assert.Throws(Of InvalidEnumArgumentException)(Sub() lc.forceDefinitionDescription = "Schneelast")
+    End Sub
+
+    <Fact>
+    Public Sub LoadCaseXmlKeepsGroupAndEccentricities()
+        Dim serializer As New Xml.Serialization.XmlSerializer(GetType(loadcase))
+        Dim quake As New loadcase With {.loadCaseGroup = loadcase.LoadCaseGroups.Earthquake, .relativeLoadEccentricityX = 7, .relativeLoadEccentricityY = 3}
+        Dim other As New loadcase With {.kmod = 0.9}
+        For Each lc In {quake, other}
+            Dim writer As New IO.StringWriter
+            serializer.Serialize(writer, lc)
+            Dim back = DirectCast(serializer.Deserialize(New IO.StringReader(writer.ToString)), loadcase)
+            Assert.Equal(lc.loadCaseGroup, back.loadCaseGroup)
+            Assert.Equal(lc.relativeLoadEccentricityX, back.relativeLoadEccentricityX)
+            Assert.Equal(lc.relativeLoadEccentricityY, back.relativeLoadEccentricityY)
+            Assert.Equal(lc.kmod, back.kmod)
+        Next
     End Sub
 End Class

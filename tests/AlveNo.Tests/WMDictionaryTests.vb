@@ -15,6 +15,11 @@ Public Class WMDictionaryTests
         Assert.False(d.Remove("x"))
         Assert.Equal({"AddItem:b", "AddItem:a", "AddItem:c", "RemoveItem:b"}, seen.ToArray)
         Assert.Equal(1, d.KeyIndexOf("c"))
+        ' Entries set through the indexer on a cleared dictionary stay when Add follows.
+        d.Clear()
+        d("x") = 1
+        d.Add("y", 2)
+        Assert.Equal({"x", "y"}, d.Keys.ToArray)
     End Sub
 
     <Fact>
@@ -28,5 +33,12 @@ Public Class WMDictionaryTests
         Dim back = DirectCast(ser.Deserialize(New StringReader(sw.ToString)), WMDictionary(Of String, Double))
         Assert.Equal({"x", "y"}, back.Keys.ToArray)
         Assert.Equal(2.5, back("y"))
+        Dim texts As New WMDictionary(Of String, String)
+        texts.Add("empty", Nothing)
+        Dim textSerializer As New XmlSerializer(GetType(WMDictionary(Of String, String)))
+        Dim textWriter As New StringWriter
+        textSerializer.Serialize(textWriter, texts)
+        Dim textsBack = DirectCast(textSerializer.Deserialize(New StringReader(textWriter.ToString)), WMDictionary(Of String, String))
+        Assert.Null(textsBack("empty"))
     End Sub
 End Class

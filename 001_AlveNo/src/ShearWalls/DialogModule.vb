@@ -8,6 +8,7 @@ Module DialogModule
     Sub testConnectorForm()
         Dim con As New Form_Connector
         con.ShowDialog()
+        con.Dispose()
     End Sub
 End Module
 End Namespace

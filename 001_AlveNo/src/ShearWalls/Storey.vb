@@ -113,6 +113,8 @@ Public Class Storey
         End Get
         Set(value As Double)
             _h = value
+            ' The heights enter the load vectors, so the load cases are calculated again.
+            _LoadCasesCalculated = False
         End Set
     End Property
 
@@ -125,6 +127,8 @@ Public Class Storey
         End Get
         Set(value As Double)
             _hA = value
+            ' The heights enter the load vectors, so the load cases are calculated again.
+            _LoadCasesCalculated = False
         End Set
     End Property
 
@@ -137,6 +141,8 @@ Public Class Storey
         End Get
         Set(value As Double)
             _hD = value
+            ' The heights enter the load vectors, so the load cases are calculated again.
+            _LoadCasesCalculated = False
         End Set
     End Property
 
@@ -520,15 +526,17 @@ Public Class Storey
 
         ' The same call with eccentricity factors 0, −1 and +1 gives the point for the centric
         ' arrows and the two corners of the hatched eccentricity rectangle.
-        pLoad = lc(0, 0, boundingRectangle, center.x, center.y)
-        pLoadMin = lc(-1, -1, boundingRectangle, center.x, center.y)
-        pLoadMax = lc(1, 1, boundingRectangle, center.x, center.y)
+        ' _center is as fresh as the centre drawn above; center itself would throw again for a
+        ' kinematic system (the eigenmode).
+        pLoad = lc(0, 0, boundingRectangle, _center.x, _center.y)
+        pLoadMin = lc(-1, -1, boundingRectangle, _center.x, _center.y)
+        pLoadMax = lc(1, 1, boundingRectangle, _center.x, _center.y)
         Dim hatchFill As New WMDraw.fill
         loadArea = New WMDraw.Rectangle(pLoadMin, pLoadMax)
         loadArea.fill.setLinearHatch(Media.Color.FromRgb(200, 10, 10), 0.25, 2, 6, 45)
         drawing.add(loadArea)
 
-        F = lc.FG(0, 0, boundingRectangle, center.x, center.y, h, hD, hA)
+        F = lc.FG(0, 0, boundingRectangle, _center.x, _center.y, h, hD, hA)
         ' maxForce is still zero here, so the load arrows are scaled to the larger of |Fx| and
         ' |Fy|. It is reset below for the wall forces.
         If maxForce = 0 Then
@@ -1694,7 +1702,6 @@ Public Class Storey
         If isKinematic Then
             rep.addParagraph("!! Lastfälle können bei einem verschieblichen System nicht berechnet werden !!")
         Else
-            rep.addHeading(1, "Lastfälle")
             For Each lcPair As KeyValuePair(Of String, loadcase) In loadcases
                 lcName = lcPair.Key
                 lc = lcPair.Value
@@ -1825,6 +1832,7 @@ Public Class Storey
         End Get
         Set(value As Object)
             loadcases.Clear()
+            _LoadCasesCalculated = False
             ' Honours the array's lower bounds, so 1-based arrays work. Column offsets are
             ' relative to the first column.
             Dim firstColumn As Integer = LBound(value, 2)
@@ -1889,6 +1897,7 @@ Public Class Storey
         End Get
         Set(value As Object)
             walls.Clear()
+            _changed = True
             Dim firstColumn As Integer = LBound(value, 2)
             Dim w As New Wall
             For i As Integer = LBound(value, 1) To UBound(value, 1)
@@ -1919,7 +1928,7 @@ Public Class Storey
                 calculate()
                 calculateLoadCases()
             Catch ex As Exception
-                MsgBox(ex.InnerException)
+                MsgBox(ex.Message)
                 Return False
             End Try
             If minMaxOnly Then
@@ -2174,7 +2183,7 @@ Public Class Storey
                 Dim alpha As Double
                 Dim alphadegI As Double = 0
 
-                If Math.Round(Math.Abs(2 * p33 * p12 - 2 * p13 * p32), 5) < 0 Then
+                If Math.Round(Math.Abs(2 * p33 * p12 - 2 * p13 * p32), 5) = 0 Then
                     'the slope is 0 or infinite
                     'parsed to Tan as below
                     If K(0, 0) > K(1, 1) Then
@@ -2319,11 +2328,13 @@ Public Class Storey
                 For Each w In _walls
                     kVert = w.verticalStiffness
                     xMDK = w.midpoint
-                    ' kVertM1 and kVertM2 are running sums over the walls in list order. Each
-                    ' wall's Wx and Wy therefore use the sums up to and including that wall, so
-                    ' reordering the walls changes the values.
+                    ' kVertM1 and kVertM2 are summed over all walls first, so every wall's Wx and Wy
+                    ' use the totals, whatever the order of the walls.
                     kVertM1 = kVertM1 + kVert * xMDK.x ^ 2
                     kVertM2 = kVertM2 + kVert * xMDK.y ^ 2
+                Next
+                For Each w In _walls
+                    xMDK = w.midpoint
                     ' A midpoint lying on the x or y axis makes this a Double division by zero.
                     w.Wx = kVertM1 / xMDK.y
                     w.Wy = kVertM2 / xMDK.x
@@ -2411,9 +2422,9 @@ Public Class Storey
                         If .loadInfluenceHeight <= 0 Then
                             ' The default influence height is half the wall height plus the slab
                             ' and superstructure heights. Example: 2.85/2 + 0.25 + 4.5 = 6.175 m.
-                            ' The value is written into the load case, so it persists after this
-                            ' run.
-                            .loadInfluenceHeight = h / 2 + hD + hA
+                            ' The load case keeps the automatic marker, so FG takes it from this
+                            ' storey's heights on every run.
+                            .loadInfluenceHeight = loadcase.LOAD_INFLUENCE_HEIGHT_AUTO
                         End If
                         ' Global displacements (ux, uy, φ) are Kinv times the load vector. The
                         ' load vector is built from the load point shifted by the eccentricity

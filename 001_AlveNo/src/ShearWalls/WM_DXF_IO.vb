@@ -22,8 +22,8 @@ Public Class WM_DXF_IO
         _wallsRead.Clear()
         _walls.Clear()
         ' The first included line sets the box directly; starting from the zeros would always pull
-        ' the origin into it. readLayersFromFile does not reset the box, so it spans every line
-        ' read since construction.
+        ' the origin into it. readLayersFromFile resets the box, so it spans the lines of the last
+        ' file read.
         _boundingBox_IsFirst = True
         _boundingBox(0) = 0
         _boundingBox(1) = 0
@@ -59,9 +59,9 @@ Public Class WM_DXF_IO
                 Dim myLayernames As New List(Of String)
 
                 For Each iName As String In _layerNames
-                    ' _layerInfo is only filled when reading with includeLines, otherwise this
-                    ' lookup throws KeyNotFoundException.
-                    If Me._layerInfo(iName) > 0 Then
+                    ' _layerInfo is only filled when reading with includeLines; a layer whose lines
+                    ' were not read is not known to be empty and stays in the list.
+                    If Not Me._layerInfo.ContainsKey(iName) OrElse Me._layerInfo(iName) > 0 Then
                         myLayernames.Add(iName)
                     End If
                 Next
@@ -178,6 +178,7 @@ Public Class WM_DXF_IO
         _wallsRead.Clear()
         _layerInfo.Clear()
         _layerNamesRead = False
+        _boundingBox_IsFirst = True
 
         ' read layers
         Dim layerCounter As Int64 = 0

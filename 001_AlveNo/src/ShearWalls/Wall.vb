@@ -140,8 +140,9 @@ Public Class Wall
     ''' </summary>
     Public Function ul(ByVal UG As MathNet.Numerics.LinearAlgebra.Vector(Of Double)) As MathNet.Numerics.LinearAlgebra.Vector(Of Double)
         ' UG must have three entries to match the 3x3 transformation matrices.
-        ul = mTRot.Transpose.Multiply(UG)
-        ul = mTTrans.Transpose().Multiply(ul)
+        ' Translate, then rotate, as calculateLoadCases does: ul = mTRot * mTTrans * UG.
+        ul = mTTrans.Multiply(UG)
+        ul = mTRot.Multiply(ul)
         kL.Multiply(ul)
         Return ul
     End Function
@@ -338,7 +339,8 @@ Public Class Wall
     ''' this.
     ''' </summary>
     Public Function addConnector(ByVal posX As Double) As Connector
-        _connectors.Add(New Connector(posX))
+        addConnector = New Connector(posX)
+        _connectors.Add(addConnector)
     End Function
 
     Public Property caption() As String

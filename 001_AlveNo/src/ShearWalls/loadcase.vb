@@ -86,6 +86,7 @@ Public Class loadcase
     ''' Setting either coordinate switches the position type to Point, so an explicit coordinate is
     ''' never ignored in favour of a centre.
     ''' </summary>
+    <XmlElement(Order:=0)>
     Property x() As Double
         Get
             Return _loadingPosition.x
@@ -95,6 +96,7 @@ Public Class loadcase
             _loadingPosition.x = value
         End Set
     End Property
+    <XmlElement(Order:=1)>
     Property y() As Double
         Get
             Return _loadingPosition.y
@@ -108,6 +110,7 @@ Public Class loadcase
     ''' Stores the given object as is and leaves the position type unchanged. Later x or y writes
     ''' change that same Point.
     ''' </summary>
+    <XmlElement(Order:=2)>
     Property loadingPosition() As Point
         Get
             Return _loadingPosition
@@ -116,6 +119,7 @@ Public Class loadcase
             _loadingPosition = value
         End Set
     End Property
+    <XmlElement(Order:=3)>
     Property loadingPositionType() As loadingPostionTypes
         Get
             Return _loadingPostionType
@@ -159,6 +163,7 @@ Public Class loadcase
             Return values
         End Get
     End Property
+    <XmlElement(Order:=4)>
     Property Fx() As Double
         Get
             Return _Fx
@@ -167,6 +172,7 @@ Public Class loadcase
             _Fx = value
         End Set
     End Property
+    <XmlElement(Order:=5)>
     Property Fy() As Double
         Get
             Return _Fy
@@ -175,6 +181,7 @@ Public Class loadcase
             _Fy = value
         End Set
     End Property
+    <XmlElement(Order:=6)>
     Property Mz() As Double
         Get
             Return _Mz
@@ -183,6 +190,7 @@ Public Class loadcase
             _Mz = value
         End Set
     End Property
+    <XmlElement(Order:=7)>
     Property loadInfluenceHeight() As Double
         Get
             Return _hLoad
@@ -191,6 +199,7 @@ Public Class loadcase
             _hLoad = value
         End Set
     End Property
+    <XmlElement(Order:=8)>
     Property forceDefinition() As forceDefinitions
         Get
             Return _forceDefinition
@@ -203,6 +212,7 @@ Public Class loadcase
     ''' This description property has no XmlIgnore, so XmlSerializer writes it and runs its setter
     ''' on load.
     ''' </summary>
+    <XmlElement(Order:=9)>
     Property forceDefinitionDescription() As String
         Get
             Return System.ComponentModel.TypeDescriptor.GetConverter(_forceDefinition) _
@@ -231,6 +241,7 @@ Public Class loadcase
     ''' <summary>
     ''' Percent of the bounding-rectangle side, so 10 means 10 % of Lx (see loadPositionEx).
     ''' </summary>
+    <XmlElement(Order:=11)>
     Property relativeLoadEccentricityX() As Double
         Get
             Return _loadEccentricityX
@@ -239,6 +250,7 @@ Public Class loadcase
             _loadEccentricityX = value
         End Set
     End Property
+    <XmlElement(Order:=12)>
     Property relativeLoadEccentricityY() As Double
         Get
             Return _loadEccentricityY
@@ -249,8 +261,10 @@ Public Class loadcase
     End Property
     ''' <summary>
     ''' Every group resets kmod, gammaQ and the caption. All groups except Other and Empty also
-    ''' overwrite both eccentricities, so set eccentricities after the group.
+    ''' overwrite both eccentricities, so set eccentricities after the group. The XmlElement orders
+    ''' make XmlSerializer write and read the group before the eccentricities, kmod and gammaQ.
     ''' </summary>
+    <XmlElement(Order:=10)>
     Property loadCaseGroup() As LoadCaseGroups
         Get
             Return _loadCaseGroup
@@ -321,27 +335,29 @@ Public Class loadcase
         End Get
     End Property
     ''' <summary>
-    ''' Setting kmod by hand marks the case as Other. The field is written directly, so gammaQ, the
-    ''' caption and the eccentricities stay as they are.
+    ''' Setting kmod by hand to another value marks the case as Other. The field is written
+    ''' directly, so gammaQ, the caption and the eccentricities stay as they are.
     ''' </summary>
+    <XmlElement(Order:=13)>
     Property kmod() As Double
         Get
             Return _kmod
         End Get
         Set(value As Double)
-            _loadCaseGroup = LoadCaseGroups.Other
+            If value <> _kmod Then _loadCaseGroup = LoadCaseGroups.Other
             _kmod = value
         End Set
     End Property
     ''' <summary>
     ''' Same rule as kmod: marks the case as Other without resetting the other group values.
     ''' </summary>
+    <XmlElement(Order:=14)>
     Property gammaQ() As Double
         Get
             Return _gammaQ
         End Get
         Set(value As Double)
-            _loadCaseGroup = LoadCaseGroups.Other
+            If value <> _gammaQ Then _loadCaseGroup = LoadCaseGroups.Other
             _gammaQ = value
         End Set
     End Property
@@ -436,15 +452,14 @@ Public Class loadcase
                     result(2) = Mz - Fx * Ly * p.y + Fy * Lx * p.x
                 Case forceDefinitions.areaLoad
 
-                    ' The automatic height is written back into loadInfluenceHeight, so later
-                    ' calls and the report reuse it and no longer recompute it from h, ha and hD.
+                    ' The automatic height is computed from h, ha and hD on every call and not
+                    ' written back, so a changed storey height is taken up.
                     ' E.g. h=3, ha=0.5, hD=0.2 gives 2.2.
                     If Me.loadInfluenceHeight = -1 Or Me.loadInfluenceHeight = 0 Then
                         load_influence_height = h / 2 + ha + hD
-                        Me.loadInfluenceHeight = load_influence_height
-                        result(0) = Fx * Ly * Me.loadInfluenceHeight
-                        result(1) = Fy * Lx * Me.loadInfluenceHeight
-                        result(2) = Mz - Fx * Ly * Me.loadInfluenceHeight * p.y + Fy * Lx * Me.loadInfluenceHeight * p.x
+                        result(0) = Fx * Ly * load_influence_height
+                        result(1) = Fy * Lx * load_influence_height
+                        result(2) = Mz - Fx * Ly * load_influence_height * p.y + Fy * Lx * load_influence_height * p.x
                     Else
                         result(0) = Fx * Ly * Me.loadInfluenceHeight
                         result(1) = Fy * Lx * Me.loadInfluenceHeight
@@ -522,20 +537,20 @@ Public Class loadcase
                 rep.addParagraph(String.Format("Kräfte: Q<sub>x,k</sub>={0:f2} kN, " &
                                                "Q<sub>y,k</sub>={1:f2} kN", Fx * Ly, Fy * Lx))
             Case forceDefinitions.areaLoad
-                ' Same automatic rule as in FG, and the value is written back to
-                ' loadInfluenceHeight as well.
+                ' Same automatic rule as in FG; the marker in loadInfluenceHeight stays.
                 If Me.loadInfluenceHeight = -1 Or Me.loadInfluenceHeight = 0 Then
                     load_influence_height = h / 2 + ha + hD
-                    Me.loadInfluenceHeight = load_influence_height
+                Else
+                    load_influence_height = Me.loadInfluenceHeight
                 End If
                 rep.addParagraph(String.Format("q<sub>x</sub>={0:f2} kN/m², " &
                                                "q<sub>y</sub>={1:f2} kN/m²", Fx, Fy))
-                rep.addParagraph(String.Format("Lasteinflusshöhe: h<sub>load</sub>={0:f2} m", loadInfluenceHeight))
+                rep.addParagraph(String.Format("Lasteinflusshöhe: h<sub>load</sub>={0:f2} m", load_influence_height))
                 rep.addParagraph(String.Format("Lasteinflussbreiten: l<sub>x</sub>={0:f2} m, " &
                                                "l<sub>y</sub>={1:f2} m", Lx, Ly))
                 rep.addParagraph(String.Format("Kräfte: Q<sub>x,k</sub>={0:f2} kN, " &
-                                               "Q<sub>y,k</sub>={1:f2} kN", Fx * Ly * Me.loadInfluenceHeight,
-                                                   Fy * Lx * Me.loadInfluenceHeight))
+                                               "Q<sub>y,k</sub>={1:f2} kN", Fx * Ly * load_influence_height,
+                                                   Fy * Lx * load_influence_height))
         End Select
 
         rep.addHeading(3, "Position")

@@ -30,8 +30,8 @@ Public Class WMDictionary(Of TKey, TValue)
 
     Private p_innerDict As SortedDictionary(Of TKey, TValue)
     ''' <summary>
-    ''' While this is True, Add first drops the lowest-sorted entry. Clear sets it, Add resets it,
-    ''' and the indexer setter leaves it unchanged.
+    ''' While this is True, Add first drops the lowest-sorted entry. Clear sets it, and Add and the
+    ''' indexer setter reset it.
     ''' </summary>
     Private p_isEmpty As Boolean = True
     Private p_emptyKey As TKey = Nothing
@@ -48,6 +48,7 @@ Public Class WMDictionary(Of TKey, TValue)
         End Get
         Set(ByVal value As TValue)
             p_innerDict(key) = value
+            p_isEmpty = False
         End Set
     End Property
 
@@ -235,8 +236,8 @@ Public Class WMDictionary(Of TKey, TValue)
             writer.WriteStartElement(valueName)
             Dim v As TValue = Me.Item(key)
             ' A nested dictionary of this exact type is written through its own WriteXml inside
-            ' the Data element.
-            If v.GetType Is GetType(WMDictionary(Of TKey, TValue)) Then
+            ' the Data element. A Nothing value goes to the serializer.
+            If v IsNot Nothing AndAlso v.GetType Is GetType(WMDictionary(Of TKey, TValue)) Then
                 TryCast(v, WMDictionary(Of TKey, TValue)).WriteXml(writer)
             Else
                 valueSerializer.Serialize(writer, v)

@@ -179,7 +179,8 @@ Public Class Line
 
 			Dim identical1 As Boolean
 			' Lines count as identical when the ratios of A, B and C agree to 6 decimals; a ratio
-			' with a zero denominator is skipped and counts as agreeing.
+			' with a zero denominator is skipped and counts as agreeing, except that a line through
+			' the origin (C = 0) matches only another such line.
 			If Not l2A = 0 And Not l2B = 0 Then
 				identical1 = (Math.Round(l1A / l2A, 6) = Math.Round(l1B / l2B, 6))
 			Else
@@ -190,7 +191,7 @@ Public Class Line
 
 				identical2 = Math.Round(l1A / l2A, 6) = Math.Round(l1C / l2C, 6)
 			Else
-				identical2 = True
+				identical2 = ((l2C = 0) = (Math.Round(l1C, 6) = 0))
 			End If
 			Dim identical3 As Boolean
 			If Not l2B = 0 And Not l2C = 0 Then

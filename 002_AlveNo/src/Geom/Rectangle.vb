@@ -26,9 +26,10 @@ Public Class Rectangle
         End Get
         Set(value As Point)
             _p1 = value
-            ' On an empty rectangle, setting one corner also sets the other. The rectangle then
-            ' starts as the single point rather than stretching to the default second corner.
-            If _isEmpty = True Then _p2 = value
+            ' On an empty rectangle, setting one corner also sets the other to a copy of it. The
+            ' rectangle then starts as the single point rather than stretching to the default
+            ' second corner.
+            If _isEmpty = True Then _p2 = New Point(value.x, value.y)
             _isEmpty = False
         End Set
     End Property
@@ -39,7 +40,7 @@ Public Class Rectangle
         End Get
         Set(value As Point)
             _p2 = value
-            If _isEmpty = True Then _p1 = value
+            If _isEmpty = True Then _p1 = New Point(value.x, value.y)
             _isEmpty = False
         End Set
     End Property

@@ -107,7 +107,7 @@ Public Class Vector
     End Function
 
     Overrides Function GetHashCode() As Integer
-        Return (((17 * 23 + _x.GetHashCode()) Mod 46684437) * 23 + _y.GetHashCode()) Mod 46684437
+        Return CInt((((17L * 23 + _x.GetHashCode()) Mod 46684437) * 23 + _y.GetHashCode()) Mod 46684437)
     End Function
 
     Function multiply(value As Double) As Vector

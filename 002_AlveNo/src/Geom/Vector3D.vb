@@ -176,10 +176,10 @@ Public Class Vector3D
         Dim V_other As Vector3D
         V_this = Me.unitVector
         V_other = vector.unitVector
-        ' Unit vectors are compared with exact equality and no tolerance. (1,0,0) and (2,0,0) both
-        ' reduce to (1,0,0) and match; (-1,0,0) does not. A zero vector matches only another zero
-        ' vector, because unitVector returns it unchanged.
-        If V_this.x = V_other.x And V_this.y = V_other.y And V_this.z = V_other.z Then
+        ' Unit vectors are compared within 1e-6 per component, as rounding differs in the last bit.
+        ' (1,0,0) and (2,0,0) both reduce to (1,0,0) and match; (-1,0,0) does not. A zero vector
+        ' matches only another zero vector, because unitVector returns it unchanged.
+        If Math.Abs(V_this.x - V_other.x) < 0.000001 And Math.Abs(V_this.y - V_other.y) < 0.000001 And Math.Abs(V_this.z - V_other.z) < 0.000001 Then
             Return True
         Else
             Return False
