@@ -86,4 +86,38 @@ Public Class DialogTests
         End Using
         Assert.Equal({"-", "LC2"}, s.loadcases.Keys.ToArray)
     End Sub
+
+    <Fact>
+    Public Sub LoadCaseDialogSuggestsANewNameForEveryAddedCase()
+        Dim s As New Storey
+        s.addWall(0, 0, 4, 0)
+        s.addWall(0, 3, 4, 3)
+        s.addWall(0, 0, 0, 3)
+        s.loadcases.Add("LC1", New loadcase(1, 1, 10, 0, 0))
+        ' Accepts the suggested name in each "Neuer Lastfall" dialog as it opens.
+        Using dialog As New Form_LoadCase With {.storey = s}, accept As New Timer With {.Interval = 50}
+            AddHandler accept.Tick, Sub()
+                                        For Each named In System.Windows.Forms.Application.OpenForms.OfType(Of Form_LoadCaseNew).ToArray
+                                            control(Of Button)(named, "Button_OK").PerformClick()
+                                        Next
+                                    End Sub
+            dialog.Show()
+            accept.Start()
+            control(Of Button)(dialog, "Button1").PerformClick()
+            control(Of Button)(dialog, "Button1").PerformClick()
+            accept.Stop()
+            control(Of Button)(dialog, "Button_OK").PerformClick()
+        End Using
+        Assert.Equal({"LC1", "LC2", "LC3"}, s.loadcases.Keys.ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub DxfImportReadsNothingWithoutARecentFile()
+        Using dialog As New Form_DXFImport
+            dialog.Show()
+            control(Of ComboBox)(dialog, "CBX_FileName").SelectedIndex = -1
+            control(Of Button)(dialog, "Button2").PerformClick()
+            Assert.Empty(control(Of CheckedListBox)(dialog, "CheckedListBox1").Items)
+        End Using
+    End Sub
 End Class

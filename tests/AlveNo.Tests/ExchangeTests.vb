@@ -35,6 +35,9 @@ Public Class ExchangeTests
         Assert.Throws(Of KeyNotFoundException)(Function() io.walls("Empty"))
         Assert.Equal(6.0, io.dxfWidth)
         Assert.Equal(5.0, io.dxfHeight)
+        ' Without lines, no layer is known to be empty.
+        io.readLayersFromFile(includeLines:=False)
+        Assert.Equal({"0", "Walls", "Outline", "Empty"}, io.layerNames.ToArray)
     End Sub
 
     <Fact>
@@ -72,5 +75,14 @@ Public Class ExchangeTests
         Assert.Equal("unknown", c.producer)
         Assert.Equal(55.0, c.F_RK(2, 1))
         Assert.Equal(1200.0, c.KSer(0, 0))
+    End Sub
+
+    <Fact>
+    Public Sub SerializedStringReadsBackAndRefusesMalformedXml()
+        Dim tags As New SerializableDictionary(Of String, String) From {{"headerLeft", "Seite {p}"}}
+        Dim back As New SerializableDictionary(Of String, String)
+        back.serializedString = tags.serializedString
+        Assert.Equal("Seite {p}", back("headerLeft"))
+        Assert.ThrowsAny(Of Exception)(Sub() back.serializedString = "<Tags><Item>")
     End Sub
 End Class

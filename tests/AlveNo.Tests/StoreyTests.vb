@@ -38,12 +38,13 @@ Public Class StoreyTests
     End Sub
 
     <Fact>
-    Public Sub BoxAroundTheOriginHasItsAxesAlongXAndY()
-        ' No coupling terms at all: the principal axes follow x and y.
+    Public Sub UncoupledBoxStifferInYHasItsFirstAxisAlongY()
+        ' 3 m x 4 m: no coupling terms, and the walls along y are the stiffer ones.
         Dim s As New Storey
-        For Each w In box().walls
-            s.addWall(w.pStart.x - 2, w.pStart.y - 1.5, w.pEnd.x - 2, w.pEnd.y - 1.5)
-        Next
+        s.addWall(0, 0, 3, 0)
+        s.addWall(0, 4, 3, 4)
+        s.addWall(0, 0, 0, 4)
+        s.addWall(3, 0, 3, 4)
         s.calculate()
         Assert.True(s.isMainAxesXY)
         Assert.Equal(8.0, s.CentralStiffness(0), 6)
