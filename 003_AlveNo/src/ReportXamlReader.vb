@@ -34,7 +34,7 @@ Friend Class ReportXamlReader
             Case XamlNodeType.StartObject
                 If Not allowed(inner.Type.UnderlyingType) Then Throw New Markup.XamlParseException(String.Format("Der Typ {0} ist in einem Bericht nicht erlaubt.", inner.Type.Name))
             Case XamlNodeType.StartMember
-                If inner.Member Is XamlLanguage.FactoryMethod OrElse (inner.Member.Name = "Source" AndAlso inner.Member.DeclaringType IsNot Nothing AndAlso GetType(ResourceDictionary).IsAssignableFrom(inner.Member.DeclaringType.UnderlyingType)) Then
+                If inner.Member = XamlLanguage.FactoryMethod OrElse (inner.Member.Name = "Source" AndAlso inner.Member.DeclaringType IsNot Nothing AndAlso GetType(ResourceDictionary).IsAssignableFrom(inner.Member.DeclaringType.UnderlyingType)) Then
                     Throw New Markup.XamlParseException(String.Format("{0} ist in einem Bericht nicht erlaubt.", inner.Member.Name))
                 End If
         End Select

@@ -208,8 +208,8 @@ Public Class StoreyTests
         again.inputData_LoadCases = New Object(,) {{"W1", "Wind", "Punktlast", 20, 0, 0, 0, "Eigendefiniert", 2, 1.5, 0, 0}}
         Assert.Equal(10.0, CDbl(again.resultData_Wall_LoadCases()(0, 1)), 6)
         again.inputData_Walls = New Object(,) {{1, "A", 0, 0, 4, 0, 0}, {2, "B", 0, 6, 4, 6, 0}, {3, "C", 0, 0, 0, 6, 0}, {4, "D", 4, 0, 4, 6, 0}}
-        Assert.Equal(6.0, CDbl(again.resultData_General()(4, 1)))
-        Assert.Equal(3.0, CDbl(again.resultData_General()(2, 1)), 6)
+        ' 4 m x 6 m: the load 1.5 m below the centre adds 30 kNm, 30*4*3/120 in the nearer wall.
+        Assert.Equal(13.0, CDbl(again.resultData_Wall_LoadCases()(0, 1)), 6)
 
         s.inputData_Elevation = New Object(,) {{"h", 3.1, "m"}, {"h D", 0.3, "m"}, {"h a", 2, "m"}}
         Dim elevation As Object(,) = s.inputData_Elevation

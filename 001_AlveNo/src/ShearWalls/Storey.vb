@@ -2028,6 +2028,8 @@ Public Class Storey
 
     Public Sub calculate()
         If _changed = True Then
+            ' A new stiffness solution makes the load-case results old.
+            _LoadCasesCalculated = False
             'Overall global stiffness matrix
             Dim i As Integer
             Dim type As New Dictionary(Of Wall.WALLTYPE, Int32)
