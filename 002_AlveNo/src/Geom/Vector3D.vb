@@ -74,7 +74,7 @@ Public Class Vector3D
     ''' <summary>
     ''' Returns or sets Coordinate of Vector specified by Index i.
     ''' </summary>
-    Default Public Property oordinate(ByVal i As Integer) As Double
+    Default Public Property Coordinate(ByVal i As Integer) As Double
         Get
             ' An index other than 0, 1 or 2 returns 0.0 on read and is ignored on write.
             Select Case i
@@ -192,11 +192,11 @@ Public Class Vector3D
     ''' <param name="value">Factor for the multiplication</param>
     ''' <returns>Vector that is value times as long as the original one.</returns>
     Public Function multiply(ByVal value As Double) As Vector3D
-        Dim V_Divided As New Vector3D
-        V_Divided.x = Me.x * value
-        V_Divided.y = Me.y * value
-        V_Divided.z = Me.z * value
-        Return V_Divided
+        Dim V_Multiplied As New Vector3D
+        V_Multiplied.x = Me.x * value
+        V_Multiplied.y = Me.y * value
+        V_Multiplied.z = Me.z * value
+        Return V_Multiplied
     End Function
 
     ''' <summary>
