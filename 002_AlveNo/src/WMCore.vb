@@ -242,14 +242,12 @@ Public Class Margin
     End Property
     Public ReadOnly Property width As Double
         Get
-            Dim w As Double = left + right
-            Return w
+            Return left + right
         End Get
     End Property
     Public ReadOnly Property height As Double
         Get
-            Dim h As Double = top + bottom
-            Return h
+            Return top + bottom
         End Get
     End Property
 End Class

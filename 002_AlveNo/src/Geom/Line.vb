@@ -62,11 +62,9 @@ Public Class Line
     End Property
     Public Property EndPoint() As Vector
         Get
-            Dim EndP As New Vector
             ' EndPoint is not stored but recomputed as start plus direction: start (1,1) dir (2,0)
             ' gives (3,1).
-            EndP = _StartPoint.add(Direction)
-            Return EndP
+            Return _StartPoint.add(Direction)
         End Get
         Set(ByVal value As Vector)
             ' StartPoint stays fixed; only the direction changes so that start plus direction
@@ -115,10 +113,7 @@ Public Class Line
         temp.StartPoint = P
         temp.Direction = Direction.normal(True)
 
-        Dim out = New Point
-        out = Intersect(temp)
-
-        Return out
+        Return Intersect(temp)
 
     End Function
 
@@ -127,10 +122,9 @@ Public Class Line
         Return (((17 * 23 + StartPoint.GetHashCode) Mod 46684437) * 23 + EndPoint.GetHashCode) Mod 46684437
     End Function
     Public Sub ReverseDirection()
-        Dim temp_StartPoint = New Vector
         ' EndPoint is derived from Direction, so it must be read before Direction is negated.
         ' Start (0,0) dir (2,1) becomes start (2,1) dir (-2,-1), the same end points swapped.
-        temp_StartPoint = EndPoint
+        Dim temp_StartPoint = EndPoint
         Direction = Direction.multiply(-1)
         StartPoint = temp_StartPoint
     End Sub
@@ -290,7 +284,7 @@ Public Class Line
 				out_intersectionParameterOther = 1
 			End If
 			If out_linesParallel Then
-				If (out_endPointParameterIfIdentical >= -eps And out_endPointParameterIfIdentical <= 1 + eps) = False Or (out_endPointParameterIfIdentical >= -eps And out_endPointParameterIfIdentical <= 1 + eps) = False Then
+				If (out_endPointParameterIfIdentical >= -eps And out_endPointParameterIfIdentical <= 1 + eps) = False Then
 					out_endPointParameterIfIdentical = Nothing
 				End If
 			End If
@@ -331,11 +325,10 @@ Public Class Line
 	End Function
 
 	Public Function OffsetLine(ByVal distance As Double) As Line
-		Dim offsetCopy As New Line
 		' MemberwiseClone copies the field values; StartPoint is then replaced rather than changed
 		' in place.
-		offsetCopy = CType(MemberwiseClone(), Line)
-		Dim offsetVector As New Vector
+		Dim offsetCopy = CType(MemberwiseClone(), Line)
+		Dim offsetVector As Vector
 
 
 		'Vectors that are zero have to be treated differently

@@ -168,7 +168,7 @@ Public Class Point
     ''' </summary>
     ''' <remarks></remarks>
     Function rotate(ByVal center As Point, ByVal alphaRad As Double) As Point
-        Dim p0 As New Point
+        Dim p0 As Point
         Dim prot As New Point
 
         'No need to rotate if the angle is a multiple of 2*pi (360°)

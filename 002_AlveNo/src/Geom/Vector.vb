@@ -1,5 +1,3 @@
-Imports System.Runtime.InteropServices
-
 Namespace Geom
 Public Class Vector
     Private _x As Double = 0.0
