@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The viewer's start. "/topdf FILE", the shell verb that WMReport.toPdf runs, writes FILE's PDF
-''' beside it and exits with SaveasPdf's return code, showing no window; a report path opens in
+''' beside it and exits with SaveAsPdf's return code, showing no window; a report path opens in
 ''' MainWindow, and no argument opens it empty.
 ''' </summary>
 Class Application
@@ -11,7 +11,7 @@ Class Application
                 ' ReportXamlReader, as in MainWindow: a report may come from someone else.
                 report = CType(ReportXamlReader.Load(stream), FlowDocument)
             End Using
-            Shutdown(XPSFileProcessor.SaveasPdf(report, IO.Path.ChangeExtension(e.Args(1), ".pdf")))
+            Shutdown(XPSFileProcessor.SaveAsPdf(report, IO.Path.ChangeExtension(e.Args(1), ".pdf")))
             Return
         End If
         Dim window As New MainWindow

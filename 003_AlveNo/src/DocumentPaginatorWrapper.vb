@@ -1,5 +1,4 @@
 Option Explicit On
-Imports System.Windows.Xps.Packaging
 Imports System.Windows.Documents
 Imports System.Windows.Media
 Imports System.Windows
@@ -96,25 +95,25 @@ Public Class DocumentPaginatorWrapper
         Dim textDraw As New DrawingVisual
         Using headerContext As DrawingContext = textDraw.RenderOpen
             Dim targetFont As New Typeface(header.FontFamily)
-            ' The result is in device-independent units (1/96 inch) even though the name ends in
-            ' _mm. For example, 10 mm gives 10 · 96 / 25.4 ≈ 37.8.
-            Dim vMargin_mm = header.verticalMargin_mm * 96.0 / 10.0 / 2.54
+            ' The result is in device-independent units (1/96 inch). For example, 10 mm gives
+            ' 10 · 96 / 25.4 ≈ 37.8.
+            Dim vMargin = header.verticalMargin_mm * 96.0 / 10.0 / 2.54
             Dim ftLeft As New FormattedText(header.replacePlaceholders(header.Left, pageNumber + 1), Globalization.CultureInfo.CurrentCulture, FlowDirection.LeftToRight, targetFont, 11, Brushes.Black)
             ftLeft.TextAlignment = TextAlignment.Left
             ' The y value is the top edge of the text, so the header's top sits the margin's
             ' distance below the page top.
-            headerContext.DrawText(ftLeft, New Point(dp.ContentBox.Left, vMargin_mm))
+            headerContext.DrawText(ftLeft, New Point(dp.ContentBox.Left, vMargin))
 
             Dim ftCenter As New FormattedText(header.replacePlaceholders(header.Center, pageNumber + 1), Globalization.CultureInfo.CurrentCulture, FlowDirection.LeftToRight, targetFont, 11, Brushes.Black)
             ' Without MaxTextWidth, Center centres the text on the x of its origin. Here that x is
             ' the middle of the content box. Right likewise ends the text at the content box's
             ' right edge.
             ftCenter.TextAlignment = TextAlignment.Center
-            headerContext.DrawText(ftCenter, New Point((dp.ContentBox.Left + dp.ContentBox.Right) / 2, vMargin_mm))
+            headerContext.DrawText(ftCenter, New Point((dp.ContentBox.Left + dp.ContentBox.Right) / 2, vMargin))
 
             Dim ftRight As New FormattedText(header.replacePlaceholders(header.Right, pageNumber + 1), Globalization.CultureInfo.CurrentCulture, FlowDirection.LeftToRight, targetFont, 11, Brushes.Black)
             ftRight.TextAlignment = TextAlignment.Right
-            headerContext.DrawText(ftRight, New Point(dp.ContentBox.Right, vMargin_mm))
+            headerContext.DrawText(ftRight, New Point(dp.ContentBox.Right, vMargin))
         End Using
 
         Dim bottomTextDraw As New DrawingVisual
@@ -123,9 +122,8 @@ Public Class DocumentPaginatorWrapper
         Const creatorModule As String = "creatorModule"
         Const creatorVersion As String = "creatorVersion"
         'Footer
-        Dim footerContext As DrawingContext = bottomTextDraw.RenderOpen()
         Dim lineheight = 0.0
-        Try
+        Using footerContext As DrawingContext = bottomTextDraw.RenderOpen()
             Dim footFont = New Typeface(footer.FontFamily)
             Dim ftLeft As New FormattedText(footer.replacePlaceholders(footer.Left, pageNumber + 1), Globalization.CultureInfo.CurrentCulture, FlowDirection.LeftToRight, footFont, fontsize, Brushes.Black)
             ftLeft.TextAlignment = TextAlignment.Left
@@ -149,11 +147,7 @@ Public Class DocumentPaginatorWrapper
             footerContext.DrawText(ftLeft, New Point(dp.ContentBox.Left, vertical_pos))
             footerContext.DrawText(ftCenter, New Point((dp.ContentBox.Left + dp.ContentBox.Right) / 2, vertical_pos))
             footerContext.DrawText(ftRight, New Point(dp.ContentBox.Right, vertical_pos))
-        Finally
-            If (Not (footerContext Is Nothing)) Then
-                CType(footerContext, IDisposable).Dispose()
-            End If
-        End Try
+        End Using
 
         Dim creatorVisual As New DrawingVisual
         Dim drawCreatorVersion As Boolean = False
@@ -200,7 +194,6 @@ Public Class DocumentPaginatorWrapper
             m2.Data = Geometry.Parse("M 34.105 52.362 H 26.395 V 50.995 H 34.105 V 47.593 H 26.395 V 46.226 H 34.105 V 42.452 H 19.844 V 56.14 H 34.105 Z")
             iconContext.DrawGeometry(Brushes.Black, Nothing, m2.Data)
             Dim m3 As New Shapes.Path
-            m3 = New Shapes.Path
             m3.Data = Geometry.Parse("M 34.063 60.956 V 60.558 H 32.605 V 58.925 H 34.063 V 58.523 H 30.938 V 58.925 H 32.262 V 60.558 H 30.938 V 60.956 Z")
             iconContext.DrawGeometry(Brushes.Black, Nothing, m3.Data)
             m3 = New Shapes.Path

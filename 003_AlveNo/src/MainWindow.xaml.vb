@@ -33,7 +33,7 @@ Partial Public Class MainWindow
         Dim st2 As New Style(GetType(Paragraph))
         st2.Setters.Add(New Setter(TextElement.FontFamilyProperty,
                                    New FontFamily("Times New Roman")))
-        st2.Setters.Add(New Setter(TextElement.FontSizeProperty, CType(14, Double)))
+        st2.Setters.Add(New Setter(TextElement.FontSizeProperty, 14.0))
         flow.Resources.Add("H1", st2)
 
         Dim para As New Paragraph(New Run("Hello world"))
@@ -82,8 +82,7 @@ Partial Public Class MainWindow
         table.RowGroups(0).Rows.Add(New TableRow())
 
         ' Alias the current working row for easy reference.
-        Dim currentRow As New TableRow
-        currentRow = table.RowGroups(0).Rows(0)
+        Dim currentRow As TableRow = table.RowGroups(0).Rows(0)
 
         ' Global formatting for the title row.
         currentRow.Background = Brushes.Silver
@@ -318,8 +317,7 @@ Partial Public Class MainWindow
 
         saveDialog.OverwritePrompt = True
         If (saveDialog.ShowDialog().Value) Then
-            Dim fileName As String
-            fileName = saveDialog.FileName
+            Dim fileName As String = saveDialog.FileName
             SaveFlowDocumentReaderWithXAMLFile(fileName)
         End If
     End Sub
@@ -355,7 +353,7 @@ Partial Public Class MainWindow
     End Sub
 
 
-    Private Sub SavePDF_CLick(sender As Object, e As RoutedEventArgs)
+    Private Sub SavePDF_Click(sender As Object, e As RoutedEventArgs)
 
         Dim lastFile As String = My.Settings.LastFile
         Dim docFileName As String
@@ -383,7 +381,7 @@ Partial Public Class MainWindow
 
             Dim flwDoc As FlowDocument = flowDocViewer.Document
             flowDocViewer.Document = Nothing
-            If XPSFileProcessor.SaveasPdf(flwDoc, fileName) = 0 Then
+            If XPSFileProcessor.SaveAsPdf(flwDoc, fileName) = 0 Then
                 Select Case MsgBox(String.Format("{0}" & vbCrLf & vbCrLf & "Pfad:" & vbCrLf & "{1}", System.IO.Path.GetFileName(fileName), System.IO.Path.GetDirectoryName(fileName)), MsgBoxStyle.YesNo + MsgBoxStyle.Information, "Erstellte PDF-Datei öffnen?")
                     Case MsgBoxResult.No
                         ' Nothing
@@ -395,7 +393,7 @@ Partial Public Class MainWindow
         End If
     End Sub
 
-    Private Sub SaveXPS_CLick(sender As Object, e As RoutedEventArgs)
+    Private Sub SaveXPS_Click(sender As Object, e As RoutedEventArgs)
 
         Dim lastFile As String = My.Settings.LastFile
         Dim docFileName As String
@@ -422,9 +420,7 @@ Partial Public Class MainWindow
         myDialog.OverwritePrompt = True
         If myDialog.ShowDialog.Value Then
             Dim fileName As String = myDialog.FileName
-            Dim flwDoc As New FlowDocument
-
-            flwDoc = flowDocViewer.Document
+            Dim flwDoc As FlowDocument = flowDocViewer.Document
             flowDocViewer.Document = Nothing
             XPSFileProcessor.SaveAsXps(flwDoc, fileName)
             flowDocViewer.Document = flwDoc

@@ -28,7 +28,7 @@ Public Class XPSFileProcessor
     ''' Renders every page to an image and hands them to PDFsharp, one PDF page each. Returns 0 on
     ''' success, 1 after showing the error.
     ''' </summary>
-    Public Shared Function SaveasPdf(flowDocument As FlowDocument, fileName As String) As Integer
+    Public Shared Function SaveAsPdf(flowDocument As FlowDocument, fileName As String) As Integer
         Try
             Dim pages = paginator(flowDocument)
             pages.ComputePageCount()
