@@ -177,18 +177,18 @@ Public Class Storey
             Dim firstRun As Boolean = True
             ' The flag ends True only when every wall has the first wall's type. An empty wall
             ' list leaves it False, so lightFrame is returned.
-            Dim foverallTypeDifferentiates As Boolean = False
+            Dim allTypesEqual As Boolean = False
             Dim firstType As Wall.WALLTYPE
             For Each w As Wall In walls
                 If firstRun Then
                     firstType = w.type
-                    foverallTypeDifferentiates = True
+                    allTypesEqual = True
                     firstRun = False
                 Else
-                    foverallTypeDifferentiates = foverallTypeDifferentiates And firstType = w.type
+                    allTypesEqual = allTypesEqual And firstType = w.type
                 End If
             Next
-            If foverallTypeDifferentiates Then
+            If allTypesEqual Then
                 Return firstType
             Else
                 Return Wall.WALLTYPE.lightFrame
@@ -382,8 +382,7 @@ Public Class Storey
             'Calculation
             boundingRectangle = New Rectangle
             ' Built fresh on every access. With no walls, the default Rectangle is returned.
-            Dim w = New Wall
-            For Each w In _walls
+            For Each w As Wall In _walls
                 'Determine bounding rectangle
                 If firstPoint = True Then
                     boundingRectangle.x1 = w.pStart.x
@@ -490,15 +489,14 @@ Public Class Storey
             Case WMDraw.Contexts.wpf
                 ' Millimetres to WPF pixels at 96 dpi: one pixel is 25.4/96 = 0.264583 mm.
                 ' Example: 160 mm becomes 604.7 px.
-                canvas.Width = width_mm / 0.26458333333333334
-                canvas.Height = height_mm / 0.26458333333333334
+                canvas.Width = width_mm / WMDraw.Drawing.MM_PER_PX
+                canvas.Height = height_mm / WMDraw.Drawing.MM_PER_PX
                 drawing.ContextObject.Item = canvas
                 drawing.ContextObject.fitHeight = True
                 drawing.ContextObject.fitWidth = True
                 drawing.ContextObject.fitProportional = True
         End Select
 
-        txt = New WMDraw.Text
         For Each w As Wall In walls
             drawing.add(New WMDraw.Line(w.pStart.x, w.pStart.y, w.pEnd.x, w.pEnd.y))
             txt = New WMDraw.Text
@@ -531,7 +529,6 @@ Public Class Storey
         pLoad = lc(0, 0, boundingRectangle, _center.x, _center.y)
         pLoadMin = lc(-1, -1, boundingRectangle, _center.x, _center.y)
         pLoadMax = lc(1, 1, boundingRectangle, _center.x, _center.y)
-        Dim hatchFill As New WMDraw.fill
         loadArea = New WMDraw.Rectangle(pLoadMin, pLoadMax)
         loadArea.fill.setLinearHatch(Media.Color.FromRgb(200, 10, 10), 0.25, 2, 6, 45)
         drawing.add(loadArea)
@@ -718,7 +715,7 @@ Public Class Storey
 
                 counter = 0
                 Dim uLocal As Vector(Of Double) = Vector(Of Double).Build.Dense(3)
-                Dim uGlobal As Vector(Of Double) = Vector(Of Double).Build.Dense(3)
+                Dim uGlobal As Vector(Of Double)
                 Dim pStartDisplaced As New Point
                 Dim pEndDisplaced As New Point
                 Dim penDisplacement As New WMDraw.pen
@@ -753,8 +750,7 @@ Public Class Storey
                 counter = 0
                 For Each w As Wall In walls
                     res = lc.wallResults(w.GUID)
-                    Dim Fglobal As Vector(Of Double) = Vector(Of Double).Build.Dense(3)
-                    Fglobal = w.mTTrans.Inverse.Multiply(w.mTRot.Inverse).Multiply(res.Fl)
+                    Dim Fglobal As Vector(Of Double) = w.mTTrans.Inverse.Multiply(w.mTRot.Inverse).Multiply(res.Fl)
                     Dim arrow As New WMDraw.ForceArrow
                     arrow.tipPoint = New WMDraw.Point(w.midpoint.x, w.midpoint.y)
                     arrow.Fx = Fglobal(0)
@@ -767,10 +763,10 @@ Public Class Storey
                 Next
 
             Case LoadCaseResultTypes.forcesExtended1
-                Dim legendPen As New WMDraw.pen
-                Dim legendFill As New WMDraw.fill
-                Dim legendRect As New WMDraw.Rectangle
-                Dim legendText As New WMDraw.Text
+                Dim legendPen As WMDraw.pen
+                Dim legendFill As WMDraw.fill
+                Dim legendRect As WMDraw.Rectangle
+                Dim legendText As WMDraw.Text
                 ' The legend has 21 colour bands in 5% steps over the lower 30% of the height. It
                 ' is labelled at 0, 25, 50, 75 and 100% of maxForcePerLength.
                 For counter = 0 To 100 Step 5
@@ -794,7 +790,7 @@ Public Class Storey
                 Next
 
                 Dim wallPen As New WMDraw.pen
-                Dim wallFill As New WMDraw.fill
+                Dim wallFill As WMDraw.fill
                 wallPen.color = Media.Color.FromRgb(10, 200, 10)
                 wallPen.opacity = 0.6
                 wallPen.thickness = 20
@@ -802,8 +798,7 @@ Public Class Storey
                 counter = 0
                 For Each w As Wall In walls
                     res = lc.wallResults(w.GUID)
-                    Dim Fglobal As Vector(Of Double) = Vector(Of Double).Build.Dense(3)
-                    Fglobal = w.mTTrans.Inverse.Multiply(w.mTRot.Inverse).Multiply(res.Fl)
+                    Dim Fglobal As Vector(Of Double) = w.mTTrans.Inverse.Multiply(w.mTRot.Inverse).Multiply(res.Fl)
                     Dim beamLoad As New WMDraw.BeamUniformLoad
                     Dim loadPen As New WMDraw.pen
                     loadPen.color = Media.Color.FromRgb(100, 250, 145)
@@ -815,17 +810,17 @@ Public Class Storey
                     beamLoad.direction = WMDraw.BeamUniformLoad.loadDirectionType.perpendicular
                     beamLoad.lengthReference = WMDraw.BeamUniformLoad.loadReferenceLength.trueLength
                     With beamLoad
-                        DirectCast(beamLoad, WMDraw.Line).startPoint.x = w.pStart.x
-                        DirectCast(beamLoad, WMDraw.Line).startPoint.y = w.pStart.y
-                        DirectCast(beamLoad, WMDraw.Line).endPoint.x = w.pEnd.x
-                        DirectCast(beamLoad, WMDraw.Line).endPoint.y = w.pEnd.y
+                        .startPoint.x = w.pStart.x
+                        .startPoint.y = w.pStart.y
+                        .endPoint.x = w.pEnd.x
+                        .endPoint.y = w.pEnd.y
                         .drawArrows = False
                         .loadOffset = New WMDraw.size(0)
                         ' The largest resultant force is drawn 7 paper units high, and the others
                         ' in proportion.
                         .loadIntensityStart = New WMDraw.size(7 * Math.Sqrt(Fglobal(0) ^ 2 + Fglobal(1) ^ 2) / maxForce, WMDraw.Reference.paper)
                         .loadIntensityEnd = .loadIntensityStart
-                        DirectCast(beamLoad, WMDraw.Line).pen = loadPen
+                        .pen = loadPen
                         .captionMidpoint = String.Format("{0:G} kN", WMHelper.SetSigFigs(Math.Sqrt(Fglobal(0) ^ 2 + Fglobal(1) ^ 2), 3))
                         .fill = wallFill
                     End With
@@ -862,7 +857,6 @@ Public Class Storey
                     loadPen.opacity = 1
                     loadPen.thickness = 8
                     Dim wallLine As New WMDraw.Line
-                    wallLine = New WMDraw.Line
                     wallLine.pen = loadPen
                     wallLine.startPoint = New WMDraw.Point(w.pStart.x, w.pStart.y)
                     wallLine.endPoint = New WMDraw.Point(w.pEnd.x, w.pEnd.y)
@@ -907,15 +901,14 @@ Public Class Storey
                 drawing.ContextObject.fitWidth = True
                 drawing.ContextObject.fitProportional = True
             Case WMDraw.Contexts.wpf
-                canvas.Width = width_mm / 0.26458333333333334
-                canvas.Height = height_mm / 0.26458333333333334
+                canvas.Width = width_mm / WMDraw.Drawing.MM_PER_PX
+                canvas.Height = height_mm / WMDraw.Drawing.MM_PER_PX
                 drawing.ContextObject.Item = canvas
                 drawing.ContextObject.fitHeight = True
                 drawing.ContextObject.fitWidth = True
                 drawing.ContextObject.fitProportional = True
         End Select
 
-        txt = New WMDraw.Text
         Try
             drawing.add(New WMDraw.Point(center.x, center.y, WMDraw.Reference.model, WMDraw.PointDisplay.dot, 2, WMDraw.Reference.paper))
         Catch ex As Exception
@@ -965,8 +958,7 @@ Public Class Storey
                         Flocal(0) = Math.Abs(_maxFx(loadcaseGroup)(w.GUID))
                         source = _maxFxSource(loadcaseGroup)(w.GUID)
                     End If
-                    Dim Fglobal As Vector(Of Double) = Vector(Of Double).Build.Dense(3)
-                    Fglobal = w.mTTrans.Inverse.Multiply(w.mTRot.Inverse).Multiply(Flocal)
+                    Dim Fglobal As Vector(Of Double) = w.mTTrans.Inverse.Multiply(w.mTRot.Inverse).Multiply(Flocal)
                     Dim arrow As New WMDraw.ForceArrow
                     arrow.tipPoint = New WMDraw.Point(w.midpoint.x, w.midpoint.y)
                     arrow.Fx = Fglobal(0)
@@ -990,10 +982,10 @@ Public Class Storey
                 Next
 
             Case LoadCaseResultTypes.forcesExtended1
-                Dim legendPen As New WMDraw.pen
-                Dim legendFill As New WMDraw.fill
-                Dim legendRect As New WMDraw.Rectangle
-                Dim legendText As New WMDraw.Text
+                Dim legendPen As WMDraw.pen
+                Dim legendFill As WMDraw.fill
+                Dim legendRect As WMDraw.Rectangle
+                Dim legendText As WMDraw.Text
                 For counter = 0 To 100 Step 5
                     legendPen = New WMDraw.pen
                     legendFill = New WMDraw.fill
@@ -1014,8 +1006,8 @@ Public Class Storey
                     End If
                 Next
 
-                Dim loadPen As New WMDraw.pen
-                Dim loadFill As New WMDraw.fill
+                Dim loadPen As WMDraw.pen
+                Dim loadFill As WMDraw.fill
                 counter = 0
                 For Each w As Wall In walls
                     Dim Flocal As Vector(Of Double) = Vector(Of Double).Build.Dense(3)
@@ -1026,8 +1018,7 @@ Public Class Storey
                         Flocal(0) = Math.Abs(_maxFx(loadcaseGroup)(w.GUID))
                         source = _maxFxSource(loadcaseGroup)(w.GUID)
                     End If
-                    Dim Fglobal As Vector(Of Double) = Vector(Of Double).Build.Dense(3)
-                    Fglobal = w.mTTrans.Inverse.Multiply(w.mTRot.Inverse).Multiply(Flocal)
+                    Dim Fglobal As Vector(Of Double) = w.mTTrans.Inverse.Multiply(w.mTRot.Inverse).Multiply(Flocal)
                     Dim beamLoad As New WMDraw.BeamUniformLoad
                     loadPen = New WMDraw.pen
                     loadPen.color = Media.Color.FromRgb(100, 190, 250)
@@ -1039,15 +1030,15 @@ Public Class Storey
                     beamLoad.direction = WMDraw.BeamUniformLoad.loadDirectionType.perpendicular
                     beamLoad.lengthReference = WMDraw.BeamUniformLoad.loadReferenceLength.trueLength
                     With beamLoad
-                        DirectCast(beamLoad, WMDraw.Line).startPoint.x = w.pStart.x
-                        DirectCast(beamLoad, WMDraw.Line).startPoint.y = w.pStart.y
-                        DirectCast(beamLoad, WMDraw.Line).endPoint.x = w.pEnd.x
-                        DirectCast(beamLoad, WMDraw.Line).endPoint.y = w.pEnd.y
+                        .startPoint.x = w.pStart.x
+                        .startPoint.y = w.pStart.y
+                        .endPoint.x = w.pEnd.x
+                        .endPoint.y = w.pEnd.y
                         .drawArrows = False
                         .loadOffset = New WMDraw.size(0)
                         .loadIntensityStart = New WMDraw.size(7 * Math.Sqrt(Fglobal(0) ^ 2 + Fglobal(1) ^ 2) / maxForce, WMDraw.Reference.paper)
                         .loadIntensityEnd = .loadIntensityStart
-                        DirectCast(beamLoad, WMDraw.Line).pen = loadPen
+                        .pen = loadPen
                         .captionMidpoint = String.Format("{0:G} kN", WMHelper.SetSigFigs(Math.Sqrt(Fglobal(0) ^ 2 + Fglobal(1) ^ 2), 3))
                         .fill = loadFill
                     End With
@@ -1057,8 +1048,7 @@ Public Class Storey
                     loadPen.color = WMHelper.rainbowColor(Math.Sqrt(Fglobal(0) ^ 2 + Fglobal(1) ^ 2) / w.length / maxForcePerLength)
                     loadPen.opacity = 1
                     loadPen.thickness = 8
-                    Dim wallLine As WMDraw.Line
-                    wallLine = New WMDraw.Line
+                    Dim wallLine As New WMDraw.Line
                     wallLine.pen = loadPen
                     wallLine.startPoint = New WMDraw.Point(w.pStart.x, w.pStart.y)
                     wallLine.endPoint = New WMDraw.Point(w.pEnd.x, w.pEnd.y)
@@ -1105,10 +1095,10 @@ Public Class Storey
         If marginTop_mm = -1 Then marginTop_mm = height_mm * 0.04
         If marginRight_mm = -1 Then marginRight_mm = width_mm * 0.04
         If marginBottom_mm = -1 Then marginBottom_mm = height_mm * 0.04
-        marginLeft_mm /= 0.26458333333333334
-        marginTop_mm /= 0.26458333333333334
-        marginRight_mm /= 0.26458333333333334
-        marginBottom_mm /= 0.26458333333333334
+        marginLeft_mm /= WMDraw.Drawing.MM_PER_PX
+        marginTop_mm /= WMDraw.Drawing.MM_PER_PX
+        marginRight_mm /= WMDraw.Drawing.MM_PER_PX
+        marginBottom_mm /= WMDraw.Drawing.MM_PER_PX
 
         Dim txt As WMDraw.Text
         Dim savedPen As WMDraw.pen
@@ -1129,8 +1119,8 @@ Public Class Storey
                 drawing.ContextObject.fitWidth = True
                 drawing.ContextObject.fitProportional = True
             Case WMDraw.Contexts.wpf
-                canvas.Width = width_mm / 0.26458333333333334
-                canvas.Height = height_mm / 0.26458333333333334
+                canvas.Width = width_mm / WMDraw.Drawing.MM_PER_PX
+                canvas.Height = height_mm / WMDraw.Drawing.MM_PER_PX
                 drawing.ContextObject.Item = canvas
                 drawing.ContextObject.Margin.left = marginLeft_mm
                 drawing.ContextObject.Margin.top = marginTop_mm
@@ -1142,8 +1132,6 @@ Public Class Storey
                 drawing.ContextObject.fitProportional = True
         End Select
 
-        txt = New WMDraw.Text
-        savedPen = New WMDraw.pen
         wallPen = New WMDraw.pen
         wallPen.color = Media.Color.FromRgb(10, 10, 10)
         wallPen.opacity = 1
@@ -1232,9 +1220,6 @@ Public Class Storey
         Dim lengthI As Double
         Dim lengthII As Double
         Try
-            axisI = New WMDraw.Line
-            axisII = New WMDraw.Line
-            axisPen = New WMDraw.pen
             lengthI = boundingRectangle.xmax - center.x
             lengthII = boundingRectangle.ymax - center.y
             ' Both axes get the shorter of the distances from the centre to the right and top
@@ -1296,8 +1281,6 @@ Public Class Storey
                     If maxWallStiffness < w.stiffness Then maxWallStiffness = w.stiffness
                 End If
             Next
-            stiffnessLine = New WMDraw.Line
-            stiffnessPen = New WMDraw.pen
             For Each w As Wall In walls
                 stiffnessPen = New WMDraw.pen
                 stiffnessPen.color = Media.Color.FromRgb(255, 0, 100)
@@ -1353,10 +1336,10 @@ Public Class Storey
 
         Dim lc As loadcase
         Dim tableData(,) As Object
-        Dim table As New Docs.Table
-        Dim row As New Docs.TableRow
-        Dim rowGroup As New Docs.TableRowGroup
-        Dim cell As New Docs.TableCell
+        Dim table As Docs.Table
+        Dim row As Docs.TableRow
+        Dim rowGroup As Docs.TableRowGroup
+        Dim cell As Docs.TableCell
         Dim reportCanvas As System.Windows.Controls.Canvas
         Dim reportPara As Docs.Paragraph
         Dim groups As Array
@@ -1399,7 +1382,6 @@ Public Class Storey
         Next
         row = New Docs.TableRow
         rowGroup = New Docs.TableRowGroup
-        cell = New Docs.TableCell
         row.Cells.Add(New Docs.TableCell(New Docs.Paragraph(New Docs.Run("i"))))
         row.Cells.Add(New Docs.TableCell(New Docs.Paragraph(New Docs.Run("index"))))
         row.Cells.Add(New Docs.TableCell(New Docs.Paragraph(New Docs.Run("caption"))))
@@ -1458,7 +1440,6 @@ Public Class Storey
         Dim modePara As Docs.Paragraph
         If isKinematic Then
             rep.addParagraph("!! Die Struktur ist verschieblich !!")
-            eigenCanvas = New System.Windows.Controls.Canvas
             ' For an unstable layout, the report shows the eigenmode instead of the stiffness
             ' tables. K and Kinv are not printed because Kinv was never formed.
             eigenCanvas = drawLoadCaseResults(_eigenmode, LoadCaseResultTypes.eigenmode, WMDraw.Contexts.wpf, 160, 100)
@@ -1539,7 +1520,6 @@ Public Class Storey
             End If
             If weakDirection <> "" Then
                 rep.addParagraph(String.Format("Die Struktur hat für {0} weniger als ein Zwanzigstel der maximalen Steifigkeit.{1}Das kann zu ungünstigem Systemverhalten und größeren Verformungen führen. Es sind sowohl zentrische als auch exzentrische Einwirkungen in beide Richtungen zu untersuchen.{1}Die Determinante für die Lösung der Steifigkeitsmatrix beträgt D={2:F0}{1}", weakDirection, Environment.NewLine, WMHelper.SetSigFigs(determinant, 5)))
-                modeCanvas = New System.Windows.Controls.Canvas
                 modeCanvas = drawLoadCaseResults(_eigenmode, LoadCaseResultTypes.eigenmode, WMDraw.Contexts.wpf, 160, 100)
                 modePara = New Docs.Paragraph
                 modePara.Inlines.Add(modeCanvas)
@@ -1555,7 +1535,6 @@ Public Class Storey
             Next
             row = New Docs.TableRow
             rowGroup = New Docs.TableRowGroup
-            cell = New Docs.TableCell
             row.Cells.Add(New Docs.TableCell(New Docs.Paragraph(New Docs.Run(""))))
             row.Cells.Add(New Docs.TableCell(New Docs.Paragraph(New Docs.Run(""))))
             row.Cells.Add(New Docs.TableCell(WMReport.paragraphFromTags("x", System.Windows.TextAlignment.Center)))
@@ -1600,7 +1579,6 @@ Public Class Storey
             Next
             row = New Docs.TableRow
             rowGroup = New Docs.TableRowGroup
-            cell = New Docs.TableCell
             row.Cells.Add(New Docs.TableCell(New Docs.Paragraph(New Docs.Run(""))))
             row.Cells.Add(New Docs.TableCell(New Docs.Paragraph(New Docs.Run(""))))
             row.Cells.Add(New Docs.TableCell(WMReport.paragraphFromTags("x", System.Windows.TextAlignment.Center)))
@@ -1644,7 +1622,6 @@ Public Class Storey
                 Next
                 row = New Docs.TableRow
                 rowGroup = New Docs.TableRowGroup
-                cell = New Docs.TableCell
                 row.Cells.Add(New Docs.TableCell(New Docs.Paragraph(New Docs.Run(""))))
                 row.Cells.Add(New Docs.TableCell(New Docs.Paragraph(New Docs.Run(""))))
                 row.Cells.Add(New Docs.TableCell(WMReport.paragraphFromTags("x", System.Windows.TextAlignment.Center)))
@@ -1682,14 +1659,12 @@ Public Class Storey
         End If
 
         rep.addHeading(1, "Geometrie")
-        reportCanvas = New System.Windows.Controls.Canvas
         reportCanvas = drawStructure(WMDraw.Contexts.wpf, 160, 100, -1, -1, -1, -1, Nothing, False, False)
         reportPara = New Docs.Paragraph
         reportPara.Inlines.Add(reportCanvas)
         rep.wpfDoc.Blocks.Add(reportPara)
 
         rep.addHeading(1, "Steifigkeitsverteilung")
-        reportCanvas = New System.Windows.Controls.Canvas
         reportCanvas = drawStructure(WMDraw.Contexts.wpf, 160, 100, -1, -1, -1, -1, Nothing, False, True)
         reportPara = New Docs.Paragraph
         reportPara.Inlines.Add(reportCanvas)
@@ -1708,7 +1683,6 @@ Public Class Storey
                 ' Each load case writes its own section. The drawing shows the results left on the
                 ' load case by the last calculation.
                 lc.addToReport(rep, lcName, walls, boundingRectangle, center.x, center.y, h, hD, hA)
-                lcCanvas = New System.Windows.Controls.Canvas
                 lcCanvas = drawLoadCaseResults(lc, LoadCaseResultTypes.forcesExtended1, WMDraw.Contexts.wpf, 160, 100)
                 lcPara = New Docs.Paragraph
                 lcPara.Inlines.Add(lcCanvas)
@@ -1775,7 +1749,6 @@ Public Class Storey
                 Next
                 rep.wpfDoc.Blocks.Add(table)
 
-                extremeCanvas = New System.Windows.Controls.Canvas
                 extremeCanvas = drawExtremeResults(grp, WMDraw.Contexts.wpf, 160, 100, LoadCaseResultTypes.forcesExtended1)
                 extremePara = New Docs.Paragraph
                 extremePara.Inlines.Add(extremeCanvas)
@@ -1836,7 +1809,7 @@ Public Class Storey
             ' Honours the array's lower bounds, so 1-based arrays work. Column offsets are
             ' relative to the first column.
             Dim firstColumn As Integer = LBound(value, 2)
-            Dim lc As New loadcase
+            Dim lc As loadcase
             For i As Integer = LBound(value, 1) To UBound(value, 1)
                 lc = New loadcase
                 With lc
@@ -1899,7 +1872,7 @@ Public Class Storey
             walls.Clear()
             _changed = True
             Dim firstColumn As Integer = LBound(value, 2)
-            Dim w As New Wall
+            Dim w As Wall
             For i As Integer = LBound(value, 1) To UBound(value, 1)
                 w = New Wall(CDbl(value(i, firstColumn + 2)), CDbl(value(i, firstColumn + 3)), CDbl(value(i, firstColumn + 4)), CDbl(value(i, firstColumn + 5)))
                 Dim wallType As Wall.WALLTYPE
@@ -2032,7 +2005,7 @@ Public Class Storey
             _LoadCasesCalculated = False
             'Overall global stiffness matrix
             Dim i As Integer
-            Dim type As New Dictionary(Of Wall.WALLTYPE, Int32)
+            Dim typeCount As New Dictionary(Of Wall.WALLTYPE, Int32)
             Dim maxCount As Int32
             Dim proposedtype As Wall.WALLTYPE
             Dim relative As Boolean
@@ -2048,13 +2021,13 @@ Public Class Storey
             ' the highest count wins. relative is the stiffnessRelative flag of a wall of that
             ' type.
             For Each w In walls
-                If type.ContainsKey(w.type) Then
-                    type(w.type) += 1
+                If typeCount.ContainsKey(w.type) Then
+                    typeCount(w.type) += 1
                 Else
-                    type.Add(w.type, 1)
+                    typeCount.Add(w.type, 1)
                 End If
-                If maxCount < type(w.type) Then
-                    maxCount = type(w.type)
+                If maxCount < typeCount(w.type) Then
+                    maxCount = typeCount(w.type)
                     proposedtype = w.type
                     relative = w.stiffnessRelative
                 End If
@@ -2067,7 +2040,7 @@ Public Class Storey
             ' so the user's input is overwritten.
             If relative = True Then
                 'Make all types relative
-                If type.Count > 1 Then
+                If typeCount.Count > 1 Then
                     For Each w In walls
                         w.type = proposedtype
                         If message = "" Then
@@ -2077,7 +2050,7 @@ Public Class Storey
                 End If
             Else
                 'Make all types not-relative
-                If type.Count > 1 Then
+                If typeCount.Count > 1 Then
                     For Each w In walls
                         If w.stiffnessRelative Then
                             w.type = proposedtype
@@ -2119,29 +2092,27 @@ Public Class Storey
             Dim evd As Factorization.Evd(Of Double) = K.Evd(Symmetricity.Unknown)
             _rank = evd.Rank
 
-            Dim maxEigenValue As Double = 0
-            Dim maxEigenValueIndex As Integer
+            Dim minEigenValue As Double = 0
+            Dim minEigenValueIndex As Integer
             For i = 0 To 2
                 If i = 0 Then
-                    maxEigenValue = evd.EigenValues(i).Real
-                    maxEigenValueIndex = i
+                    minEigenValue = evd.EigenValues(i).Real
+                    minEigenValueIndex = i
                 Else
-                    ' Despite the variable's name, this keeps the eigenvalue of smallest
-                    ' magnitude. Its eigenvector is the softest deformation of the storey, and it
-                    ' is drawn as the eigenmode. Example: eigenvalues 500, 20 and 3000 select
+                    ' This keeps the eigenvalue of smallest magnitude. Its eigenvector is the
+                    ' softest deformation of the storey, and it is drawn as the eigenmode. Example: eigenvalues 500, 20 and 3000 select
                     ' index 1. The starting value is set in the first pass, so zero is never
                     ' compared against.
-                    If Math.Abs(maxEigenValue) > Math.Abs(evd.EigenValues(i).Real) Then
-                        maxEigenValue = evd.EigenValues(i).Real
-                        maxEigenValueIndex = i
+                    If Math.Abs(minEigenValue) > Math.Abs(evd.EigenValues(i).Real) Then
+                        minEigenValue = evd.EigenValues(i).Real
+                        minEigenValueIndex = i
                     End If
                 End If
             Next
-            _eigenmode = New loadcase
             ' The eigenmode is computed before the determinant check on purpose. The report draws
             ' _eigenmode for a kinematic system, and after the throw below nothing else would set
             ' it.
-            _eigenmode = calculateEigenForm(evd.EigenVectors.Column(maxEigenValueIndex))
+            _eigenmode = calculateEigenForm(evd.EigenVectors.Column(minEigenValueIndex))
 
             ' The tolerance is absolute and applies to the determinant in the units of K. Scaling
             ' all wall stiffnesses by a factor s scales the determinant by s³, so relative
@@ -2247,7 +2218,6 @@ Public Class Storey
 
                     Dim mC As Matrix(Of Double) = mCTrans.Multiply(mCRot)
 
-                    KI = Matrix(Of Double).Build.Dense(3, 3)
                     KI = mC.Transpose.Multiply(K).Multiply(mC)
 
                     _CentralStiffness(0) = KI(0, 0)
@@ -2326,20 +2296,20 @@ Public Class Storey
                 Dim kVert As Double
                 Dim kVertM1 As Double
                 Dim kVertM2 As Double
-                Dim xMDK As Point
+                Dim wallMidpoint As Point
                 For Each w In _walls
                     kVert = w.verticalStiffness
-                    xMDK = w.midpoint
+                    wallMidpoint = w.midpoint
                     ' kVertM1 and kVertM2 are summed over all walls first, so every wall's Wx and Wy
                     ' use the totals, whatever the order of the walls.
-                    kVertM1 = kVertM1 + kVert * xMDK.x ^ 2
-                    kVertM2 = kVertM2 + kVert * xMDK.y ^ 2
+                    kVertM1 = kVertM1 + kVert * wallMidpoint.x ^ 2
+                    kVertM2 = kVertM2 + kVert * wallMidpoint.y ^ 2
                 Next
                 For Each w In _walls
-                    xMDK = w.midpoint
+                    wallMidpoint = w.midpoint
                     ' A midpoint lying on the x or y axis makes this a Double division by zero.
-                    w.Wx = kVertM1 / xMDK.y
-                    w.Wy = kVertM2 / xMDK.x
+                    w.Wx = kVertM1 / wallMidpoint.y
+                    w.Wy = kVertM2 / wallMidpoint.x
                 Next
 
                 _changed = False
@@ -2359,7 +2329,7 @@ Public Class Storey
         For Each w In walls
             wResult = w.mTRot.Multiply(w.mTTrans).Multiply(res.UG)
             FL = w.kL.Multiply(wResult)
-            res.addRestult(w.GUID, wResult, FL)
+            res.addResult(w.GUID, wResult, FL)
         Next
         Return res
     End Function
@@ -2438,7 +2408,7 @@ Public Class Storey
                             wResult = w.mTRot.Multiply(w.mTTrans).Multiply(.UG)
                             FL = w.kL.Multiply(wResult)
 
-                            .addRestult(w.GUID, wResult, FL)
+                            .addResult(w.GUID, wResult, FL)
                             ' _extremeF is taken across all groups and combinations. A tie keeps
                             ' the first wall found. _extremeFWallIndex is the position in the
                             ' walls list, not w.index.

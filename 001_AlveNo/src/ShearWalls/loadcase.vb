@@ -372,8 +372,7 @@ Public Class loadcase
     ''' </summary>
     ReadOnly Property MzG() As Double
         Get
-            Dim FYL = Mz - Fx * y + Fy * x
-            Return FYL
+            Return Mz - Fx * y + Fy * x
         End Get
     End Property
     ''' <summary>
@@ -437,8 +436,7 @@ Public Class loadcase
             result(0) = Fx
             result(1) = Fy
             result(2) = MzG
-            Dim p As New WMDraw.Point
-            p = Me.loadPositionEx(factor_ex, factor_ey, boundingRectangle, cx, cy)
+            Dim p As WMDraw.Point = Me.loadPositionEx(factor_ex, factor_ey, boundingRectangle, cx, cy)
             Select Case Me.forceDefinition
                 Case forceDefinitions.pointLoad
                     result(0) = Fx
@@ -477,8 +475,7 @@ Public Class loadcase
     <XmlIgnore()>
     Property UG() As MathNet.Numerics.LinearAlgebra.Vector(Of Double)
         Get
-            Dim tmp As MathNet.Numerics.LinearAlgebra.Vector(Of Double) = _UG
-            Return tmp
+            Return _UG
         End Get
         Friend Set(ByVal value As MathNet.Numerics.LinearAlgebra.Vector(Of Double))
             _UG = value
@@ -489,7 +486,7 @@ Public Class loadcase
     ''' and Fl are compared separately, so they can come from different calls. On a tie the earlier
     ''' vector stays. The first call for a GUID stores both as given.
     ''' </summary>
-    Public Sub addRestult(ByVal guid As Guid, ByVal ul As MathNet.Numerics.LinearAlgebra.Vector(Of Double), ByVal Fl As MathNet.Numerics.LinearAlgebra.Vector(Of Double))
+    Public Sub addResult(ByVal guid As Guid, ByVal ul As MathNet.Numerics.LinearAlgebra.Vector(Of Double), ByVal Fl As MathNet.Numerics.LinearAlgebra.Vector(Of Double))
         Dim i As Integer
         If _wallResults.ContainsKey(guid) Then
             For i = 0 To 2
@@ -554,14 +551,14 @@ Public Class loadcase
         End Select
 
         rep.addHeading(3, "Position")
-        Dim scwpTypeString = ""
+        Dim positionCaption = ""
         Select Case Me.loadingPositionType
             Case loadingPostionTypes.GeometricCenter
-                scwpTypeString = "Mittelpunkt des umschriebenen Rechtecks"
+                positionCaption = "Mittelpunkt des umschriebenen Rechtecks"
             Case loadingPostionTypes.StiffnessCenter
-                scwpTypeString = "Steifigkeitszentrum"
+                positionCaption = "Steifigkeitszentrum"
             Case Else
-                scwpTypeString = "Definierter Punkt"
+                positionCaption = "Definierter Punkt"
         End Select
         Dim p As WMDraw.Point
         Dim pLeft, pRight As WMDraw.Point
@@ -572,7 +569,7 @@ Public Class loadcase
         pRight = Me.loadPositionEx(1, 1, boundingRectangle, cx, cy)
 
         rep.addParagraph(String.Format("{0}: x={1:f3} m, " &
-                                       "y={2:f3} m", scwpTypeString, p.x, p.y))
+                                       "y={2:f3} m", positionCaption, p.x, p.y))
         Dim s$
         If Me.relativeLoadEccentricityX <> 0 Or Me.relativeLoadEccentricityY <> 0 Then
             s = String.Format("Exzentrizität: e<sub>x</sub>={0:f3} %, " &
@@ -591,9 +588,7 @@ Public Class loadcase
         ' Three single-row groups: UG x, UG y and the rotation phi z.
         Dim xTable As New System.Windows.Documents.Table
         Dim tr As New System.Windows.Documents.TableRow()
-        Dim trg As New System.Windows.Documents.TableRowGroup()
-        Dim tc As New System.Windows.Documents.TableCell()
-        tr = New System.Windows.Documents.TableRow()
+        Dim trg As System.Windows.Documents.TableRowGroup
         tr.Cells.Add(New System.Windows.Documents.TableCell(WMReport.paragraphFromTags("U<sub>G,x</sub>",
                         System.Windows.TextAlignment.Left)))
         tr.Cells.Add(New System.Windows.Documents.TableCell(New System.Windows.Documents.Paragraph(
