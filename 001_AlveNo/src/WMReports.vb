@@ -23,7 +23,7 @@ Public Class WMReport
     Private p_footer As New headerFooter
 #End Region
 
-#Region "Propeties"
+#Region "Properties"
     ''' <summary>
     ''' set or get saved-status of the report
     ''' </summary>
@@ -53,8 +53,7 @@ Public Class WMReport
     ''' </summary>
     Private Sub updateFileExtension()
         If p_filename = "" Then Exit Sub
-        Dim oldExtension As String = ""
-        oldExtension = System.IO.Path.GetExtension(p_filename)
+        Dim oldExtension As String = System.IO.Path.GetExtension(p_filename)
         If oldExtension = "" Then
             p_filename = p_filename & p_fileExtension
         Else
@@ -360,9 +359,9 @@ Public Class WMReport
 
         Dim thisTable As New Windows.Documents.Table
 
-        Dim tableRow As New Windows.Documents.TableRow
-        Dim tableRowGroup As New Windows.Documents.TableRowGroup
-        Dim tableCell As New Windows.Documents.TableCell()
+        Dim tableRow As Windows.Documents.TableRow
+        Dim tableRowGroup As Windows.Documents.TableRowGroup
+        Dim tableCell As Windows.Documents.TableCell
 
 
         'do formatting of table
@@ -491,15 +490,15 @@ Public Class WMReport
     Shared Function paragraphFromTags(ByVal Text As String, Optional ByVal alignment As Windows.TextAlignment = Windows.TextAlignment.Left) As Windows.Documents.Paragraph
         Dim p As New Windows.Documents.Paragraph
         Dim l As New List(Of Windows.Documents.Run)
-        Dim Tag0pos As Integer
-        Dim T1pos As Integer
+        Dim firstTagPos As Integer
+        Dim textPos As Integer
         Dim thisTagpos As Integer
         Dim nextTagPos As Integer
         Dim nextTag As Integer
 
         Dim s1 As String
         Dim s2 As String
-        Dim isTrue As Boolean
+        Dim tagFound As Boolean
 
         'for symbol-replace
         Dim symbolcount As Integer = 0
@@ -544,34 +543,34 @@ Public Class WMReport
 
         'build the underlined and italic and subscript/superscript and bold runs
 
-        T1pos = 1
+        textPos = 1
         ' Positions are 1-based, as InStr and Mid use them. Each pass picks the earliest opening
-        ' tag of the five found from T1pos on. The text before it becomes a plain run, and the
+        ' tag of the five found from textPos on. The text before it becomes a plain run, and the
         ' text up to the first matching closing tag becomes a styled run.
         Do
-            Tag0pos = 0
-            isTrue = False
+            firstTagPos = 0
+            tagFound = False
             'search all tags and remember the first one
             For i = LBound(tags) To UBound(tags)
                 s1 = String.Format("<{0}>", tags(i))
                 s2 = String.Format("</{0}>", tags(i))
-                nextTagPos = InStr(T1pos, Text, s1)
+                nextTagPos = InStr(textPos, Text, s1)
                 If nextTagPos > 0 Then
-                    If isTrue = False Then
-                        Tag0pos = nextTagPos
+                    If tagFound = False Then
+                        firstTagPos = nextTagPos
                         nextTag = i
                     Else
-                        If nextTagPos < Tag0pos Then
-                            Tag0pos = nextTagPos
+                        If nextTagPos < firstTagPos Then
+                            firstTagPos = nextTagPos
                             nextTag = i
                         End If
                     End If
-                    isTrue = True
+                    tagFound = True
                 End If
 
             Next
-            If isTrue Then
-                nextTagPos = Tag0pos
+            If tagFound Then
+                nextTagPos = firstTagPos
                 i = nextTag
             End If
             If nextTagPos > 0 Then
@@ -583,7 +582,7 @@ Public Class WMReport
                 thisTagpos = InStr(nextTagPos, Text, s2)
                 If thisTagpos > 0 Then
                     'if found the first run is the part before the tag, the second is the part inside the tag
-                    Dim firstRun = New Windows.Documents.Run(Mid(Text, T1pos, nextTagPos - T1pos))
+                    Dim firstRun = New Windows.Documents.Run(Mid(Text, textPos, nextTagPos - textPos))
                     Dim secondRun = New Windows.Documents.Run(Mid(Text, nextTagPos + Len(s1), thisTagpos - nextTagPos - Len(s1)))
 
                     ' The style is a resource reference. It resolves only where a "subscript",
@@ -592,14 +591,14 @@ Public Class WMReport
                     secondRun.SetResourceReference(Windows.FrameworkElement.StyleProperty, tagsStyle(i))
                     p.Inlines.Add(firstRun)
                     p.Inlines.Add(secondRun)
-                    T1pos = thisTagpos + Len(s2)
+                    textPos = thisTagpos + Len(s2)
                 Else
                     ' An opening tag without its closing tag ends the search; the rest of the text,
                     ' tag included, becomes the plain last run.
                     nextTagPos = 0
                 End If
             End If
-        Loop While T1pos < Text.Length And nextTagPos > 0
+        Loop While textPos < Text.Length And nextTagPos > 0
 
         ' A text of length 1 is taken whole. An empty text adds no inline at all, and the
         ' paragraph stays empty.
@@ -609,9 +608,9 @@ Public Class WMReport
             firstRun.Text = Text
             p.Inlines.Add(firstRun)
 
-        ElseIf T1pos <= Text.Length Then
+        ElseIf textPos <= Text.Length Then
             'add remainder of textString to last 
-            Dim firstRun = New Windows.Documents.Run(Mid(Text, T1pos))
+            Dim firstRun = New Windows.Documents.Run(Mid(Text, textPos))
 
             p.Inlines.Add(firstRun)
 
@@ -728,7 +727,7 @@ Public Class WMReport
         myprocinf.Verb = "topdf"
         myprocinf.FileName = Me.fileName
 
-        Dim myproc As New System.Diagnostics.Process
+        Dim myproc As System.Diagnostics.Process
 
         Dim exitcode As Integer
         ' A verb that is not registered, or a start that fails or hands over to a running process
@@ -816,15 +815,11 @@ End Class
         Set(value As String)
             ' Reading adds to the existing entries without clearing them. An exception, such as
             ' malformed XML or a duplicate key, reaches the caller; the entries read before it stay.
-            Try
-                Using strrdr As New System.IO.StringReader(value)
-                    Using xmlrdr As System.Xml.XmlReader = System.Xml.XmlReader.Create(strrdr)
-                        Me.ReadXml(xmlrdr)
-                    End Using
+            Using strrdr As New System.IO.StringReader(value)
+                Using xmlrdr As System.Xml.XmlReader = System.Xml.XmlReader.Create(strrdr)
+                    Me.ReadXml(xmlrdr)
                 End Using
-            Catch ex As Exception
-                Throw
-            End Try
+            End Using
         End Set
     End Property
 
