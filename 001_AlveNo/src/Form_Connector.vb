@@ -31,9 +31,9 @@ Public Class Form_Connector
         ' keeps the .tmp extension.
         Dim filename As String = System.IO.Path.GetTempFileName()
 
-        Dim reader As System.Xml.Serialization.XmlSerializer = New System.Xml.Serialization.XmlSerializer(GetType(ShearWalls.Connectors))
+        Dim serializer As New System.Xml.Serialization.XmlSerializer(GetType(ShearWalls.Connectors))
         Dim file As New System.IO.StreamWriter(filename)
-        reader.Serialize(file, tmp)
+        serializer.Serialize(file, tmp)
         ' Close flushes the buffered XML; without it the file can stay empty.
         file.Close()
 

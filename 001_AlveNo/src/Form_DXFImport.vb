@@ -139,9 +139,8 @@ Public Class Form_DXFImport
         'determine translation and scaling from geometry source (in project units)
         'to output (mm) and clipbox (default: image, px)
 
-        Dim geoSRC As New ShearWalls.Rectangle
+        Dim geoSRC As ShearWalls.Rectangle = myStorey.boundingRectangle
         Dim geoDST As New ShearWalls.Rectangle
-        geoSRC = myStorey.boundingRectangle
 
         Dim r = gr.VisibleClipBounds
         ' Leaves a 5 % margin on each side. Example: a width of 500 gives x1 = 25 and x2 = 475.

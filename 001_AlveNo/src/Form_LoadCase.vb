@@ -221,8 +221,7 @@ Public Class Form_LoadCase
         Select Case dlgres
             Case Is = Windows.Forms.DialogResult.OK
                 Dim newLoadcase As New ShearWalls.loadcase
-                Dim newKeysValuePair As New KeyValuePair(Of String, ShearWalls.loadcase)
-                newKeysValuePair = New KeyValuePair(Of String, ShearWalls.loadcase)(mydialog.loadCaseName, newLoadcase)
+                Dim newKeysValuePair As New KeyValuePair(Of String, ShearWalls.loadcase)(mydialog.loadCaseName, newLoadcase)
 
                 If mydialog.loadCaseKeys.Contains(mydialog.loadCaseName) = False Then
                     Try

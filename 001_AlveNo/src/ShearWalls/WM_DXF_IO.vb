@@ -16,7 +16,7 @@ Public Class WM_DXF_IO
     Private _boundingBox(3) As Double
     Private _boundingBox_IsFirst As Boolean ' boolean if boundingbox has been read, false is boundingbox is initialized or used, true if first object is included into bounding box
 
-    Public sub new
+    Public Sub New
         _layerNamesRead = False
         _layerNames.Clear()
         _wallsRead.Clear()
@@ -29,7 +29,7 @@ Public Class WM_DXF_IO
         _boundingBox(1) = 0
         _boundingBox(2) = 0
         _boundingBox(3) = 0
-    End sub
+    End Sub
 
     Public Property filename() As String
         Get
@@ -87,9 +87,7 @@ Public Class WM_DXF_IO
         For Each wall_i As Wall In myStorey.walls
 
             ' Add Wall Line
-            Dim cWall As New netDxf.Entities.Line
-            ' Replaces the empty line created on the line above.
-            cWall = New netDxf.Entities.Line(New netDxf.Vector2(wall_i.pStart.x, wall_i.pStart.y), New netDxf.Vector2(wall_i.pEnd.x, wall_i.pEnd.y))
+            Dim cWall As New netDxf.Entities.Line(New netDxf.Vector2(wall_i.pStart.x, wall_i.pStart.y), New netDxf.Vector2(wall_i.pEnd.x, wall_i.pEnd.y))
             cWall.Layer = lWall
             doc.AddEntity(cWall)
 
@@ -187,8 +185,7 @@ Public Class WM_DXF_IO
                 layerCounter = layerCounter + 1
             End If
             If includeLines Then
-                Dim myWalls As New List(Of Wall)
-                myWalls = Me.readLinesForLayer(dxfLoad, myLayer.Name)
+                Dim myWalls As List(Of Wall) = Me.readLinesForLayer(dxfLoad, myLayer.Name)
                 If myWalls.Count > 0 Then
                     _walls.Add(myLayer.Name, myWalls)
                     _wallsRead.Add(myLayer.Name, True)
