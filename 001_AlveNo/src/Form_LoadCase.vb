@@ -178,39 +178,39 @@ Public Class Form_LoadCase
     ''' "LC0". On a tie, the first key reaching the maximum keeps its prefix. A digit run beyond the
     ''' Long range makes CLng throw.
     ''' </summary>
-    Private Function findSuccessorString(myArray As String()) As String
-        Dim newName As String = ""
-        Dim myLong As Long
-        Dim maxIndex As Long = 0
-        myLong = 0
+    Private Function findSuccessorString(names As String()) As String
+        Dim digits As String = ""
+        Dim successor As Long
+        Dim maxSuccessor As Long = 0
+        successor = 0
         Dim basisName As String = "LC"
 
-        For Each s As String In myArray
-            newName = ""
-            Dim myLongLen As Long = Len(s) - 1
-            While myLongLen >= 0
-                Dim myChar As Char = s.Substring(myLongLen, 1)
-                If IsNumeric(s.Substring(myLongLen, 1)) Then
-                    newName = myChar & newName
+        For Each s As String In names
+            digits = ""
+            Dim charPos As Long = Len(s) - 1
+            While charPos >= 0
+                Dim ch As Char = s.Substring(charPos, 1)
+                If IsNumeric(s.Substring(charPos, 1)) Then
+                    digits = ch & digits
                 Else
                     Exit While
                 End If
-                myLongLen = myLongLen - 1
+                charPos = charPos - 1
             End While
 
-            If newName.Length > 0 Then
-                myLong = CLng(newName) + 1
+            If digits.Length > 0 Then
+                successor = CLng(digits) + 1
             Else
-                myLong = 1
+                successor = 1
             End If
-            If maxIndex < myLong Then
-                maxIndex = myLong
-                ' myLongLen now points at the last non-digit, so this keeps everything before the
+            If maxSuccessor < successor Then
+                maxSuccessor = successor
+                ' charPos now points at the last non-digit, so this keeps everything before the
                 ' digit run.
-                basisName = s.Substring(0, myLongLen + 1)
+                basisName = s.Substring(0, charPos + 1)
             End If
         Next
-        Return basisName & maxIndex
+        Return basisName & maxSuccessor
     End Function
     Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) Handles Button1.Click
         Dim mydialog As New Form_LoadCaseNew
