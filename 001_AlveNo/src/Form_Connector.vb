@@ -5,7 +5,7 @@ Public Class Form_Connector
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
-        Dim tmp As New ShearWalls.Connectors
+        Dim connectorList As New ShearWalls.Connectors
         For i As Integer = 0 To 4
             ' Argument steps 0, 0.3, 0.6, 0.9, 1.2.
             Dim connector As New ShearWalls.Connector(i * 0.3)
@@ -23,7 +23,7 @@ Public Class Form_Connector
             connector.Kser_zck = 1200.0
             connector.caption = "name_" + CStr(i)
             connector.producer = "any"
-            tmp.connectors.Add(connector)
+            connectorList.connectors.Add(connector)
         Next
 
 
@@ -33,7 +33,7 @@ Public Class Form_Connector
 
         Dim serializer As New System.Xml.Serialization.XmlSerializer(GetType(ShearWalls.Connectors))
         Dim file As New System.IO.StreamWriter(filename)
-        serializer.Serialize(file, tmp)
+        serializer.Serialize(file, connectorList)
         ' Close flushes the buffered XML; without it the file can stay empty.
         file.Close()
 

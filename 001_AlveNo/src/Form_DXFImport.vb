@@ -243,11 +243,11 @@ Public Class Form_DXFImport
     End Sub
     '-------------------------demo >
     Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
-        Dim FORM As New Form_LoadCase
-        FORM.storey = Me.storey
-        Dim ret = FORM.ShowDialog
+        Dim dialog As New Form_LoadCase
+        dialog.storey = Me.storey
+        Dim ret = dialog.ShowDialog
         ' The storey is replaced only when the dialog ends with OK.
-        If ret = Windows.Forms.DialogResult.OK Then storey = FORM.storey
+        If ret = Windows.Forms.DialogResult.OK Then storey = dialog.storey
     End Sub
 
     Private Sub Form_DXFImport_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
@@ -278,10 +278,10 @@ Public Class Form_DXFImport
     End Sub
 
     Private Sub Button5_Click(sender As Object, e As EventArgs) Handles Button5.Click
-        Dim FORM As New Form_Walls
-        FORM.storey = Me.storey
-        Dim ret = FORM.ShowDialog
-        If ret = DialogResult.OK Then storey = FORM.storey
+        Dim dialog As New Form_Walls
+        dialog.storey = Me.storey
+        Dim ret = dialog.ShowDialog
+        If ret = DialogResult.OK Then storey = dialog.storey
     End Sub
 
     Private Sub Form_DXFImport_Load(sender As Object, e As EventArgs) Handles MyBase.Load
